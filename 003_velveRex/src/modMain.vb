@@ -18,7 +18,7 @@ Module modMain
         End If
     End Function
 
-    Public Function GET_Control_from_Controls(ByVal ctrName As String, ByVal mControls) As Object
+    Public Function GET_Control_from_Controls(ByVal ctrName As String, ByVal mControls As Object) As Object
         Dim ctr As Control
         Try
             ' Looks up the collection key first, then searches child collections depth-first.
