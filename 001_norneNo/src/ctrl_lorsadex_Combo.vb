@@ -632,8 +632,8 @@ Imports Microsoft.VisualBasic.Compatibility
 
             Else ' m_value<>0
                 ' Items are keyed "k" followed by the value, so value 42 is looked up as "k42".
-                ' Here crtItem takes the 0-based Index of the item.
-                crtItem = xfrm.lstComboList.Items.Item("k" & m_Value).Index
+                ' Here crtItem takes the 1-based position of the item, as Up and Down count it.
+                crtItem = xfrm.lstComboList.Items.Item("k" & m_Value).Index + 1
                 m_ItemSelected = xfrm.lstComboList.Items.Item("k" & m_Value)
                 xfrm.lstComboList.Items.Item("k" & m_Value).Selected = True
             End If
@@ -1018,7 +1018,7 @@ Imports Microsoft.VisualBasic.Compatibility
                 xfrm.lstComboList.SelectedItems.Clear()
                 m_ItemSelected = xfrm.lstComboList.Items.Item("k" & m_Value)
                 m_ItemSelected.Focused = True
-                crtItem = (ItemSelected.Index)
+                crtItem = (ItemSelected.Index) + 1
                 If Not m_ItemSelected Is Nothing Then
                     txtSelectie.Text = m_ItemSelected.Text
                     txtSelectie.SelectionStart = 0
@@ -1564,7 +1564,7 @@ Imports Microsoft.VisualBasic.Compatibility
         m_Key = m_ItemSelected.Name
         m_ItemSelected = xfrm.lstComboList.FocusedItem
         txtSelectie.Text = m_ItemSelected.Text
-        crtItem = m_ItemSelected.Index
+        crtItem = m_ItemSelected.Index + 1
         If bChange = False Then
 
             RaiseEvent ValueChanged(Me, Nothing)

@@ -1,0 +1,140 @@
+Imports System.Reflection
+Imports norneNo
+
+Public Class ComboTests
+
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
+    End Sub
+
+    Private Shared Function Combo(ByRef host As Form) As lorsadex_ComboBox
+        Dim box As New lorsadex_ComboBox()
+        host = Show(box)
+        box.Add(Key:="k5", Text:="Cinci", Tag:=5)
+        box.Add(Key:="k7", Text:="Sapte", Tag:=7)
+        box.Add(Key:="k6", Text:="Sase", Tag:=6)
+        Return box
+    End Function
+
+    Private Shared Function List(ByVal box As lorsadex_ComboBox) As ListView
+        Return CType(Field(Field(box, "_xfrm"), "_lstComboList"), ListView)
+    End Function
+
+    <Fact>
+    Public Sub N1_the_arrow_opens_the_list_below_the_control_and_a_pick_sets_the_value()
+        Dim host As Form = Nothing
+        Dim box As lorsadex_ComboBox = Combo(host)
+        Dim changes As Integer = 0
+        AddHandler box.ValueChanged, Sub(s, e) changes += 1
+        Dim arrow As PictureBox = CType(Field(box, "_Picture2"), PictureBox)
+        Assert.Equal(12, CType(Field(box, "_ImageList1"), ImageList).Images.Count)
+        Assert.NotNull(arrow.Image)
+
+        Raise(arrow, "OnClick", EventArgs.Empty)
+        Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
+        Assert.True(dropDown.Visible)
+        Dim corner As Drawing.Point = box.PointToScreen(Drawing.Point.Empty)
+        Assert.InRange(dropDown.Left, corner.X - 2, corner.X + 2)
+        Assert.InRange(dropDown.Top, corner.Y + 18, corner.Y + 23)
+
+        Dim item As ListViewItem = List(box).Items(1)
+        item.Focused = True
+        item.Selected = True
+        Raise(List(box), "OnDoubleClick", EventArgs.Empty)
+        Pump()
+        Assert.False(dropDown.Visible)
+        Assert.Equal(7, box.Value)
+        Assert.Equal("k7", box.Key)
+        Assert.Equal("Sapte", box.Text)
+        Assert.True(changes > 0)
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub N1_Escape_Enter_and_Tab_close_the_list_and_Clear_empties_it()
+        Dim host As Form = Nothing
+        Dim box As lorsadex_ComboBox = Combo(host)
+        Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
+        For Each key As Keys In {Keys.Escape, Keys.Enter, Keys.Tab}
+            box.Prepare_DropDown(0, True)
+            Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
+            Assert.True(dropDown.Visible)
+            Press(dropDown, key)
+            Assert.False(dropDown.Visible)
+        Next
+        box.Prepare_DropDown(0, True)
+        Press(text, Keys.Escape)
+        Assert.False(CType(Field(box, "_xfrm"), Form).Visible)
+
+        box.Value = 6
+        box.Clear()
+        Assert.Equal(0, box.ItemsCount)
+        Assert.Equal(0, box.Value)
+        Assert.Equal("", box.Text)
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub N1_a_header_click_sorts_the_list_and_a_second_click_reverses_it()
+        Dim host As Form = Nothing
+        Dim box As lorsadex_ComboBox = Combo(host)
+        box.Prepare_DropDown(0, True)
+        Raise(List(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal({"Cinci", "Sapte", "Sase"}, List(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        Raise(List(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal({"Sase", "Sapte", "Cinci"}, List(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub N2_Up_and_Down_step_from_the_picked_item_and_stop_at_the_ends()
+        Dim host As Form = Nothing
+        Dim box As lorsadex_ComboBox = Combo(host)
+        Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
+        box.Prepare_DropDown(0, True)
+        Dim item As ListViewItem = List(box).Items(1)
+        item.Focused = True
+        item.Selected = True
+        Assert.Equal(7, box.Value)
+
+        Press(text, Keys.Down)
+        Assert.Equal(6, box.Value)
+        Assert.Equal("Sase", box.Text)
+        Press(text, Keys.Down)
+        Assert.Equal(6, box.Value)
+        Press(text, Keys.Up)
+        Assert.Equal(7, box.Value)
+        Press(text, Keys.Up)
+        Press(text, Keys.Up)
+        Assert.Equal(5, box.Value)
+        Assert.Equal("Cinci", box.Text)
+
+        box.Value = 7
+        Press(text, Keys.Down)
+        Assert.Equal(6, box.Value)
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub N2_typed_letters_select_by_prefix_Backspace_shortens_it_and_Delete_clears_the_value()
+        Dim host As Form = Nothing
+        Dim box As lorsadex_ComboBox = Combo(host)
+        Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
+        Dim changes As Integer = 0
+        AddHandler box.ValueChanged, Sub(s, e) changes += 1
+        Type(text, "SAS")
+        Assert.Equal(6, box.Value)
+        Assert.Equal("Sase", box.Text)
+        Press(text, Keys.Back)
+        Assert.Equal(7, box.Value)
+        Assert.Equal("Sapte", box.Text)
+
+        changes = 0
+        Press(text, Keys.Delete)
+        Assert.Equal(0, box.Value)
+        Assert.Equal("", box.Text)
+        Assert.True(changes > 0)
+        host.Close()
+    End Sub
+
+End Class
