@@ -14,7 +14,7 @@ Public Class Database
         Me.New(IO.Path.Combine(Root, "database", "erp.sql"), IO.Path.Combine(Root, "example", "data.sql"))
     End Sub
 
-    Public Sub New(ByVal ParamArray scripts() As String)
+    Friend Sub New(ByVal ParamArray scripts() As String)
         Dim arguments As String = """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStandIn.exe") & """ 0"
         For Each script As String In scripts
             arguments &= " """ & script & """"
