@@ -1,0 +1,5 @@
+INSERT INTO Detalii_Tipuri VALUES (1, N'Descriere', 3, -1, N'txtDescriere')
+INSERT INTO Detalii_Tipuri VALUES (2, N'Partener', 2, -1, N'cboPartener')
+INSERT INTO Detalii_Tipuri VALUES (3, N'Suma', 1, -1, N'numSuma')
+INSERT INTO Detalii_Tipuri VALUES (4, N'Activ', 5, 0, N'chkActiv')
+INSERT INTO Detalii_Tipuri VALUES (5, N'Data', 4, 0, N'dtpData')
