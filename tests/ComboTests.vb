@@ -3,7 +3,7 @@ Imports norneNo
 
 Public Class ComboTests
 
-    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+    Friend Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
         target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
     End Sub
 
@@ -134,6 +134,31 @@ Public Class ComboTests
         Assert.Equal(0, box.Value)
         Assert.Equal("", box.Text)
         Assert.True(changes > 0)
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub N5_the_date_view_shows_the_date_and_takes_typed_dates_on_leaving_and_on_the_timer()
+        Dim box As New lorsadex_ComboBox() With {.ViewType = 1}
+        Dim host As Form = Show(box)
+        Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
+        box.ValueDate = New Date(2024, 3, 5)
+        Assert.Equal("05.Mar.2024", box.Text)
+
+        text.Text = "10.Apr.2024"
+        Raise(text, "OnLeave", EventArgs.Empty)
+        Assert.Equal(New Date(2024, 4, 10), box.ValueDate)
+        Assert.Equal("10.Apr.2024", box.Text)
+
+        text.Text = "12/25/2024"
+        Raise(CType(Field(box, "_tmrFocusT"), Timer), "OnTick", EventArgs.Empty)
+        Assert.Equal(New Date(2024, 12, 25), box.ValueDate)
+        Assert.Equal("25.Dec.2024", box.Text)
+
+        text.Text = "nu e data"
+        Raise(text, "OnLeave", EventArgs.Empty)
+        Assert.Equal(New Date(2024, 12, 25), box.ValueDate)
+        Assert.Equal("25.Dec.2024", box.Text)
         host.Close()
     End Sub
 

@@ -53,8 +53,11 @@ End Class
 ''' <summary>What a person does on the screen: shows controls, types keys, answers message boxes.</summary>
 Public Module Screen
 
-    ''' <summary>Shows the controls on a new form and lets it paint.</summary>
+    ''' <summary>Shows the controls on a new form, on a screen cleared of earlier tests' windows.</summary>
     Public Function Show(ByVal ParamArray controls() As Control) As Form
+        For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            open.Dispose()
+        Next
         Dim host As New Form() With {.Width = 1200, .Height = 800, .StartPosition = FormStartPosition.Manual, .Location = New Drawing.Point(0, 0)}
         Dim top As Integer = 10
         For Each item As Control In controls
@@ -63,6 +66,7 @@ Public Module Screen
             host.Controls.Add(item)
         Next
         host.Show()
+        host.Activate()
         Pump()
         Return host
     End Function

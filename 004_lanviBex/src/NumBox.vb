@@ -190,7 +190,9 @@ bye: sbHandler("IsChrDecimal", Err.Number, Err.Description)
 
     Private Sub TxtNumFormat(ByRef sIni As String, ByRef pIni As Short, ByRef sFin As String, ByRef pFin As Short)
         On Error GoTo bye
-        If Not IsNumeric(sIni) Then
+        ' A just-typed second separator leaves the text non-numeric until FirstCharDot below
+        ' removes the older one, so it is tested without separators.
+        If Not IsNumeric(Replace(sIni, ctDecSep, "")) Then
             sIni = FormatNumber(pIni, ctNrDec)
         End If
         Dim AllowDotAtFirst As Boolean = False
