@@ -17,7 +17,8 @@ if [ ${#missing[@]} -gt 0 ]; then
 fi
 
 dotnet build ErpClient.slnx -nologo -v quiet -clp:ErrorsOnly
-export LANG=en_US.UTF-8 LC_ALL=en_US.UTF-8
+export LANG=en_US.UTF-8
+unset LC_ALL
 
 case "${1:-test}" in
 test)

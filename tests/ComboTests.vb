@@ -30,6 +30,8 @@ Public Class ComboTests
         Assert.Equal(12, CType(Field(box, "_ImageList1"), ImageList).Images.Count)
         Assert.NotNull(arrow.Image)
 
+        Raise(box, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
+        Pump()
         Raise(arrow, "OnClick", EventArgs.Empty)
         Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
         Assert.True(dropDown.Visible)
