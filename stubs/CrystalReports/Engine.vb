@@ -146,7 +146,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
         Public Property Name As String
         Public Property Left As Integer
-        Public Overridable Property Top As Integer
+        Public Property Top As Integer
         Public MustOverride ReadOnly Property Kind As ReportObjectKind
 
         Public ReadOnly Property ObjectFormat As ObjectFormat

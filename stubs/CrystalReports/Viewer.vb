@@ -12,7 +12,6 @@ Namespace CrystalDecisions.Windows.Forms
         Private ReadOnly mTexts As New TextBox() With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Top, .Height = 160, .ScrollBars = ScrollBars.Vertical}
         Private ReadOnly mRows As New DataGridView() With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False}
         Private WithEvents mReport As ReportDocument
-        Private mZoom As Integer = 100
 
         Public Sub New()
             Controls.Add(mRows)
@@ -35,7 +34,6 @@ Namespace CrystalDecisions.Windows.Forms
 
         ''' <summary>1 fits the page width, 2 the whole page; any other number is a percentage.</summary>
         Public Sub Zoom(ByVal ZoomLevel As Integer)
-            mZoom = ZoomLevel
             Dim size As Single = 8.25F * If(ZoomLevel > 2, ZoomLevel / 100.0F, 1.0F)
             mTexts.Font = New System.Drawing.Font(mTexts.Font.FontFamily, size)
             mRows.Font = mTexts.Font
