@@ -124,6 +124,7 @@ Public Class ReportTests
         Dim control As New lorsadex_Report_001()
         Dim other As New TextBox()
         Dim host As Form = Show(control, other)
+        Assert.Equal(7, CType(Field(control, "_ImageList1"), ImageList).Images.Count)
         control.BackgroundColor = Drawing.ColorTranslator.ToOle(Drawing.Color.Red)
         control.ForegroundColor = Drawing.ColorTranslator.ToOle(Drawing.Color.Blue)
         Assert.Equal(Drawing.Color.Red.ToArgb(), control.BackColor.ToArgb())
