@@ -60,14 +60,12 @@ Namespace Microsoft.InteropFormTools
         ''' <summary>Raises Leave, Validating and Validated on the user control once focus has left it.</summary>
         Public Shared Sub HandleFocus(ByVal f As UserControl)
             If f.ContainsFocus Then Return
-            Dim onLeave As System.Reflection.MethodInfo = GetType(Control).GetMethod("OnLeave", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
-            onLeave.Invoke(f, New Object() {System.EventArgs.Empty})
+            Dim raise = Sub(name As String, e As System.EventArgs) GetType(Control).GetMethod(name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {e})
+            raise("OnLeave", System.EventArgs.Empty)
             If f.CausesValidation Then
                 Dim ev As New System.ComponentModel.CancelEventArgs()
-                GetType(Control).GetMethod("OnValidating", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {ev})
-                If Not ev.Cancel Then
-                    GetType(Control).GetMethod("OnValidated", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {System.EventArgs.Empty})
-                End If
+                raise("OnValidating", ev)
+                If Not ev.Cancel Then raise("OnValidated", System.EventArgs.Empty)
             End If
         End Sub
 

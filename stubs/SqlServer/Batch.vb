@@ -84,7 +84,7 @@ Public Class Batch
                 Else
                     Run(Split(text), state)
                 End If
-            Catch ex As Exception When TypeOf ex Is SqliteException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException
+            Catch ex As Exception
                 state.Results.Add(New Result() With {.ErrorMessage = ex.Message})
             End Try
         End SyncLock

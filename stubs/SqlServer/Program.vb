@@ -59,7 +59,8 @@ Public Class Session
                     Case &H6 : Send(&H4, DoneToken(&HFD, &H20, 0))
                 End Select
             Loop
-        Catch ex As IOException
+        Catch ex As Exception
+            Console.Error.WriteLine(ex.Message)
         Finally
             mClient.Close()
         End Try
