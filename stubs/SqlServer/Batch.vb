@@ -39,7 +39,7 @@ Public Class Batch
     Private ReadOnly mProcedures As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
     Private Shared ReadOnly Starters As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "SELECT", "INSERT", "UPDATE", "DELETE", "DECLARE", "SET", "IF", "BEGIN", "END", "ELSE", "EXEC", "EXECUTE", "CREATE", "DROP", "ALTER", "PRINT", "RETURN"}
+        "SELECT", "INSERT", "UPDATE", "DELETE", "DECLARE", "SET", "IF", "BEGIN", "END", "ELSE", "EXEC", "EXECUTE", "CREATE"}
 
     Public Sub New()
         mDatabase = New SqliteConnection("Data Source=:memory:;Version=3")
@@ -66,7 +66,6 @@ Public Class Batch
         Public Variables As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Public NoCount As Boolean
         Public Results As New List(Of Result)
-        Public Returned As Boolean
     End Class
 
     Public Function Execute(ByVal sql As String, ByVal parameters As Dictionary(Of String, Object)) As List(Of Result)
@@ -167,7 +166,7 @@ Public Class Batch
 
     Private Sub Run(ByVal statements As List(Of String), ByVal state As State)
         Dim i As Integer = 0
-        While i < statements.Count AndAlso Not state.Returned
+        While i < statements.Count
             RunUnit(statements, i, state, True)
         End While
     End Sub
@@ -179,9 +178,8 @@ Public Class Batch
         i += 1
         Select Case word
             Case "BEGIN"
-                If Regex.IsMatch(statement, "^BEGIN\s+TRAN", RegexOptions.IgnoreCase) Then Return
                 While i < statements.Count AndAlso Not statements(i).Equals("END", StringComparison.OrdinalIgnoreCase)
-                    RunUnit(statements, i, state, run AndAlso Not state.Returned)
+                    RunUnit(statements, i, state, run)
                 End While
                 i += 1
             Case "IF"
@@ -209,12 +207,6 @@ Public Class Batch
                 If m.Success Then state.NoCount = m.Groups(1).Value.ToUpperInvariant() = "ON" : Return
                 m = Regex.Match(statement, "^SET\s+(@\w+)\s*=\s*(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 If m.Success Then state.Variables(m.Groups(1).Value) = Evaluate(m.Groups(2).Value, state)
-                Return
-            Case "PRINT", "DROP", "ALTER", "END", "ELSE"
-                If word = "DROP" Then Query(statement, state)
-                Return
-            Case "RETURN"
-                state.Returned = True
                 Return
             Case "EXEC", "EXECUTE"
                 CallProcedure(statement, state)
@@ -301,7 +293,7 @@ Public Class Batch
 
     Public Shared Function ToDate(ByVal value As Object) As Date
         If TypeOf value Is Date Then Return CDate(value)
-        Dim formats() As String = {"yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd", "yyyy-MM-ddTHH:mm:ss", "MM/dd/yyyy", "MM/dd/yyyy HH:mm:ss", "yyyyMMdd"}
+        Dim formats() As String = {"yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd", "MM/dd/yyyy"}
         Return Date.ParseExact(System.Convert.ToString(value, CultureInfo.InvariantCulture), formats, CultureInfo.InvariantCulture, DateTimeStyles.None)
     End Function
 

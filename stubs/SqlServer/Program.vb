@@ -350,64 +350,27 @@ Public Class TdsReader
         Return Encoding.Unicode.GetString(Take(Byte1() * 2))
     End Function
 
-    ''' <summary>Reads a parameter's TYPE_INFO and value.</summary>
+    ''' <summary>Reads a parameter's TYPE_INFO and value: the integers and strings that the parts send.</summary>
     Public Function TypedValue() As Object
         Dim type As Integer = Byte1()
         Select Case type
-            Case &H26, &H68, &H6D, &H6F, &H24
+            Case &H26
                 Byte1()
                 Dim length As Integer = Byte1()
                 If length = 0 Then Return DBNull.Value
                 Dim raw() As Byte = Take(length)
-                Select Case type
-                    Case &H26
-                        Select Case length
-                            Case 1 : Return CLng(raw(0))
-                            Case 2 : Return CLng(BitConverter.ToInt16(raw, 0))
-                            Case 4 : Return CLng(BitConverter.ToInt32(raw, 0))
-                            Case Else : Return BitConverter.ToInt64(raw, 0)
-                        End Select
-                    Case &H68 : Return raw(0) <> 0
-                    Case &H6D : Return If(length = 4, CDbl(BitConverter.ToSingle(raw, 0)), BitConverter.ToDouble(raw, 0))
-                    Case &H6F
-                        If length = 4 Then Return New Date(1900, 1, 1).AddDays(BitConverter.ToUInt16(raw, 0)).AddMinutes(BitConverter.ToUInt16(raw, 2))
-                        Return New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(raw, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(raw, 4) / 0.3))
-                    Case Else : Return New Guid(raw)
+                Select Case length
+                    Case 1 : Return CLng(raw(0))
+                    Case 2 : Return CLng(BitConverter.ToInt16(raw, 0))
+                    Case 4 : Return CLng(BitConverter.ToInt32(raw, 0))
+                    Case Else : Return BitConverter.ToInt64(raw, 0)
                 End Select
-            Case &H6A, &H6C
-                Byte1()
-                Byte1()
-                Dim scale As Integer = Byte1()
-                Dim length As Integer = Byte1()
-                If length = 0 Then Return DBNull.Value
-                Dim sign As Integer = Byte1()
-                Dim magnitude(15) As Byte
-                Array.Copy(Take(length - 1), magnitude, length - 1)
-                Dim number As New Decimal(BitConverter.ToInt32(magnitude, 0), BitConverter.ToInt32(magnitude, 4), BitConverter.ToInt32(magnitude, 8), sign = 0, CByte(scale))
-                Return number
-            Case &HE7, &HEF, &HA7, &HAF, &HA5
-                Dim maxLength As Integer = UInt16()
-                If type <> &HA5 Then Skip(5)
-                Dim raw() As Byte
-                If maxLength = &HFFFF Then
-                    If BitConverter.ToInt64(mData, mPosition) = -1 Then Skip(8) : Return DBNull.Value
-                    Skip(8)
-                    Dim whole As New MemoryStream()
-                    Do
-                        Dim chunk As Integer = BitConverter.ToInt32(mData, mPosition)
-                        Skip(4)
-                        If chunk = 0 Then Exit Do
-                        whole.Write(Take(chunk), 0, chunk)
-                    Loop
-                    raw = whole.ToArray()
-                Else
-                    Dim length As Integer = UInt16()
-                    If length = &HFFFF Then Return DBNull.Value
-                    raw = Take(length)
-                End If
-                If type = &HA5 Then Return raw
-                If type = &HE7 Or type = &HEF Then Return Encoding.Unicode.GetString(raw)
-                Return Encoding.Default.GetString(raw)
+            Case &HE7
+                UInt16()
+                Skip(5)
+                Dim length As Integer = UInt16()
+                If length = &HFFFF Then Return DBNull.Value
+                Return Encoding.Unicode.GetString(Take(length))
             Case Else
                 Throw New NotSupportedException("TDS type 0x" & type.ToString("X2"))
         End Select
