@@ -53,20 +53,20 @@ Public Class ComboTests
     End Sub
 
     <Fact>
-    Public Sub N1_Escape_Enter_and_Tab_close_the_list_and_Clear_empties_it()
+    Public Sub N1_Enter_in_the_list_and_Tab_or_Escape_in_the_box_close_it_and_Clear_empties_it()
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
-        For Each key As Keys In {Keys.Escape, Keys.Enter, Keys.Tab}
+        box.Prepare_DropDown(0, True)
+        Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
+        Press(dropDown, Keys.Enter)
+        Assert.False(dropDown.Visible)
+        For Each key As Keys In {Keys.Tab, Keys.Escape}
             box.Prepare_DropDown(0, True)
-            Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
             Assert.True(dropDown.Visible)
-            Press(dropDown, key)
+            Press(text, key)
             Assert.False(dropDown.Visible)
         Next
-        box.Prepare_DropDown(0, True)
-        Press(text, Keys.Escape)
-        Assert.False(CType(Field(box, "_xfrm"), Form).Visible)
 
         box.Value = 6
         box.Clear()

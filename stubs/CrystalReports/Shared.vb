@@ -6,16 +6,11 @@ Namespace CrystalDecisions.Shared
         DefaultAlign = 0
         LeftAlign = 1
         HorizontalCenterAlign = 2
-        RightAlign = 3
-        Justified = 4
     End Enum
 
     Public Enum LineStyle
         NoLine = 0
         SingleLine = 1
-        DoubleLine = 2
-        DashLine = 3
-        DotLine = 4
     End Enum
 
     ''' <summary>Named by the typed reports' toolbox-bitmap attributes.</summary>

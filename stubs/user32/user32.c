@@ -35,11 +35,11 @@ static unsigned int pointer(POINT *at)
 
 int32_t GetCursorPos(POINT *point) { pointer(point); return 1; }
 
-/* The sign bit is set while the button is down: 1 left, 2 right, 4 middle. */
+/* The sign bit is set while the button is down: 1 left, 2 right. */
 int16_t GetAsyncKeyState(int32_t key)
 {
     unsigned int mask = pointer(NULL);
-    unsigned int button = key == 1 ? Button1Mask : key == 2 ? Button3Mask : key == 4 ? Button2Mask : 0;
+    unsigned int button = key == 1 ? Button1Mask : key == 2 ? Button3Mask : 0;
     return (mask & button) ? (int16_t)0x8000 : 0;
 }
 
