@@ -17,7 +17,7 @@ Public Class ComboDataTests
         box.sSQLScript = "Select IdPartener, Nume, CodFiscal from ap_Parteneri where Visible = -1 order by 2"
         box.INIT_CONTROLS()
         Assert.Equal(3, box.ItemsCount)
-        Dim list As ListView = CType(Field(Field(box, "_xfrm"), "_lstComboList"), ListView)
+        Dim list As ListView = DropDownList(box)
         Assert.Equal({"Nume", "CodFiscal"}, list.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToArray())
         Dim item As ListViewItem = list.Items("k2")
         Assert.Equal("Alba Trans SA", item.Text)

@@ -1,11 +1,6 @@
-Imports System.Reflection
 Imports norneNo
 
 Public Class ComboTests
-
-    Friend Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
-    End Sub
 
     Private Shared Function Combo(ByRef host As Form) As lorsadex_ComboBox
         Dim box As New lorsadex_ComboBox()
@@ -14,10 +9,6 @@ Public Class ComboTests
         box.Add(Key:="k7", Text:="Sapte", Tag:=7)
         box.Add(Key:="k6", Text:="Sase", Tag:=6)
         Return box
-    End Function
-
-    Private Shared Function List(ByVal box As lorsadex_ComboBox) As ListView
-        Return CType(Field(Field(box, "_xfrm"), "_lstComboList"), ListView)
     End Function
 
     <Fact>
@@ -39,10 +30,10 @@ Public Class ComboTests
         Assert.InRange(dropDown.Left, corner.X - 2, corner.X + 2)
         Assert.InRange(dropDown.Top, corner.Y + 18, corner.Y + 23)
 
-        Dim item As ListViewItem = List(box).Items(1)
+        Dim item As ListViewItem = DropDownList(box).Items(1)
         item.Focused = True
         item.Selected = True
-        Raise(List(box), "OnDoubleClick", EventArgs.Empty)
+        Raise(DropDownList(box), "OnDoubleClick", EventArgs.Empty)
         Pump()
         Assert.False(dropDown.Visible)
         Assert.Equal(7, box.Value)
@@ -81,10 +72,10 @@ Public Class ComboTests
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
         box.Prepare_DropDown(0, True)
-        Raise(List(box), "OnColumnClick", New ColumnClickEventArgs(0))
-        Assert.Equal({"Cinci", "Sapte", "Sase"}, List(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
-        Raise(List(box), "OnColumnClick", New ColumnClickEventArgs(0))
-        Assert.Equal({"Sase", "Sapte", "Cinci"}, List(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal({"Cinci", "Sapte", "Sase"}, DropDownList(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal({"Sase", "Sapte", "Cinci"}, DropDownList(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
         host.Close()
     End Sub
 
@@ -94,7 +85,7 @@ Public Class ComboTests
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
         box.Prepare_DropDown(0, True)
-        Dim item As ListViewItem = List(box).Items(1)
+        Dim item As ListViewItem = DropDownList(box).Items(1)
         item.Focused = True
         item.Selected = True
         Assert.Equal(7, box.Value)

@@ -39,7 +39,7 @@ Public Class LanviBexTests
         Assert.Equal("125.00", number.TextValue)
 
         Box(number).Text = ""
-        ComboTests.Raise(Box(number), "OnLeave", EventArgs.Empty)
+        Raise(Box(number), "OnLeave", EventArgs.Empty)
         Assert.Equal("0.00", number.TextValue)
         host.Close()
     End Sub
@@ -54,12 +54,12 @@ Public Class LanviBexTests
                           Tuple.Create(500.0, "Numarul introdus (500.00) este prea mare!" & vbLf & vbLf & "MAXIMUL ADMIS: 100.00")}
             number.Value = item.Item1
             Dim validating As New ComponentModel.CancelEventArgs()
-            Assert.Equal({item.Item2}, Answering(Sub() ComboTests.Raise(Box(number), "OnValidating", validating)))
+            Assert.Equal({item.Item2}, Answering(Sub() Raise(Box(number), "OnValidating", validating)))
             Assert.True(validating.Cancel)
         Next
         number.Value = 50
         Dim valid As New ComponentModel.CancelEventArgs()
-        Assert.Empty(Answering(Sub() ComboTests.Raise(Box(number), "OnValidating", valid)))
+        Assert.Empty(Answering(Sub() Raise(Box(number), "OnValidating", valid)))
         Assert.False(valid.Cancel)
         host.Dispose()
     End Sub
@@ -75,13 +75,13 @@ Public Class LanviBexTests
         Assert.Equal("-12.34", number.Text)
         Assert.Equal(-12.34, number.Value)
         Assert.Equal(-12.34D, number.DecimalValue)
-        ComboTests.Raise(number, "OnLeave", EventArgs.Empty)
+        Raise(number, "OnLeave", EventArgs.Empty)
         Assert.Equal("-12.34", number.Text)
 
         number.Text = "42"
         Assert.Equal(42, number.IntValue)
         number.Text = "abc"
-        ComboTests.Raise(number, "OnLeave", EventArgs.Empty)
+        Raise(number, "OnLeave", EventArgs.Empty)
         Assert.Equal("0.00", number.Text)
 
         number.Text = ""

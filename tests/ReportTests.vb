@@ -28,7 +28,7 @@ Public Class ReportTests
     End Function
 
     Private Shared Function Texts(ByVal combo As lorsadex_ComboBox) As String()
-        Dim list As ListView = CType(Field(Field(combo, "_xfrm"), "_lstComboList"), ListView)
+        Dim list As ListView = DropDownList(combo)
         Return list.Items.Cast(Of ListViewItem).Select(Function(x) String.Join("|", x.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))).ToArray()
     End Function
 

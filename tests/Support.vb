@@ -122,6 +122,16 @@ Public Module Screen
         Return texts
     End Function
 
+    ''' <summary>Raises a control's event through its own protected On... method.</summary>
+    Public Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
+    End Sub
+
+    ''' <summary>The list of a combo's drop-down form.</summary>
+    Public Function DropDownList(ByVal box As norneNo.lorsadex_ComboBox) As ListView
+        Return CType(Field(Field(box, "_xfrm"), "_lstComboList"), ListView)
+    End Function
+
     ''' <summary>A private member of a control, read as its own code reads it.</summary>
     Public Function Field(ByVal owner As Object, ByVal name As String) As Object
         Return owner.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner)
