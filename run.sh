@@ -8,7 +8,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 
 missing=()
-for package in mono-complete libgdiplus libsqlite3-0 xvfb xauth gcc libx11-dev; do
+for package in mono-complete libgdiplus libsqlite3-0 xvfb xauth xdotool gcc libx11-dev; do
     dpkg -s "$package" >/dev/null 2>&1 || missing+=("$package")
 done
 if [ ${#missing[@]} -gt 0 ]; then

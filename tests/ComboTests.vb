@@ -11,19 +11,26 @@ Public Class ComboTests
         Return box
     End Function
 
+    Private Shared Function Arrow(ByVal box As lorsadex_ComboBox) As PictureBox
+        Return CType(Field(box, "_Picture2"), PictureBox)
+    End Function
+
+    Private Shared Function Texts(ByVal box As lorsadex_ComboBox) As String()
+        Return DropDownList(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray()
+    End Function
+
     <Fact>
     Public Sub N1_the_arrow_opens_the_list_below_the_control_and_a_pick_sets_the_value()
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim changes As Integer = 0
         AddHandler box.ValueChanged, Sub(s, e) changes += 1
-        Dim arrow As PictureBox = CType(Field(box, "_Picture2"), PictureBox)
         Assert.Equal(12, CType(Field(box, "_ImageList1"), ImageList).Images.Count)
-        Assert.NotNull(arrow.Image)
+        Assert.NotNull(Arrow(box).Image)
 
         Raise(box, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
         Pump()
-        Raise(arrow, "OnClick", EventArgs.Empty)
+        Raise(Arrow(box), "OnClick", EventArgs.Empty)
         Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
         Assert.True(dropDown.Visible)
         Dim corner As Drawing.Point = box.PointToScreen(Drawing.Point.Empty)
@@ -44,14 +51,18 @@ Public Class ComboTests
     End Sub
 
     <Fact>
-    Public Sub N1_Enter_in_the_list_and_Tab_or_Escape_in_the_box_close_it_and_Clear_empties_it()
+    Public Sub N1_Enter_Escape_and_Tab_close_the_list_and_give_the_box_the_keys_and_Clear_empties_it()
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
-        box.Prepare_DropDown(0, True)
         Dim dropDown As Form = CType(Field(box, "_xfrm"), Form)
-        Press(dropDown, Keys.Enter)
-        Assert.False(dropDown.Visible)
+        For Each key As String In {"Return", "Tab", "Escape"}
+            Click(Arrow(box))
+            Assert.True(dropDown.Visible)
+            Keyboard(key)
+            Assert.False(dropDown.Visible)
+            Assert.True(text.Focused)
+        Next
         For Each key As Keys In {Keys.Tab, Keys.Escape}
             box.Prepare_DropDown(0, True)
             Assert.True(dropDown.Visible)
@@ -73,9 +84,18 @@ Public Class ComboTests
         Dim box As lorsadex_ComboBox = Combo(host)
         box.Prepare_DropDown(0, True)
         Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
-        Assert.Equal({"Cinci", "Sapte", "Sase"}, DropDownList(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        Assert.Equal({"Cinci", "Sapte", "Sase"}, Texts(box))
         Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
-        Assert.Equal({"Sase", "Sapte", "Cinci"}, DropDownList(box).Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        Assert.Equal({"Sase", "Sapte", "Cinci"}, Texts(box))
+
+        Dim amounts As New lorsadex_ComboBox()
+        host.Controls.Add(amounts)
+        For Each amount As String In {"1,234.50", "999.00", "87.25", "12,000.00"}
+            amounts.Add(Key:="k" & amount, Text:=amount, Tag:=CInt(CDbl(amount)))
+        Next
+        amounts.Prepare_DropDown(0, True)
+        Raise(DropDownList(amounts), "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal({"87.25", "999.00", "1,234.50", "12,000.00"}, Texts(amounts))
         host.Close()
     End Sub
 
@@ -105,6 +125,22 @@ Public Class ComboTests
         box.Value = 7
         Press(text, Keys.Down)
         Assert.Equal(6, box.Value)
+        box.Value = 7
+        Click(Arrow(box))
+        Keyboard("Escape")
+        Press(text, Keys.Down)
+        Assert.Equal(6, box.Value)
+
+        box.Value = 7
+        Click(Arrow(box))
+        Keyboard("Down")
+        Assert.Equal({"6", "k6", "Sase"}, {CStr(box.Value), box.Key, box.Text})
+
+        Dim reported As Long = -1
+        AddHandler box.ValueChanged, Sub(s, e) reported = box.Value
+        box.Value = 99
+        Assert.Equal(0, reported)
+        Assert.Equal(0, box.Value)
         host.Close()
     End Sub
 
@@ -121,6 +157,11 @@ Public Class ComboTests
         Press(text, Keys.Back)
         Assert.Equal(7, box.Value)
         Assert.Equal("Sapte", box.Text)
+        Type(text, "S")
+        Click(Arrow(box))
+        Assert.Equal(6, box.Value)
+        Assert.Equal("Sase", box.Text)
+        Keyboard("Escape")
 
         changes = 0
         Press(text, Keys.Delete)

@@ -102,6 +102,26 @@ Public Module Screen
         Next
     End Sub
 
+    ''' <summary>Real keys through the X server (xdotool), to the control that holds Mono's focus.</summary>
+    Public Sub Keyboard(ByVal keys As String)
+        Dim tool As Process = Process.Start("xdotool", "mousemove 1100 750 key " & keys)
+        Dim context As New ApplicationContext()
+        Dim timer As New Timer() With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   If tool.HasExited Then timer.Stop() : context.ExitThread()
+                               End Sub
+        timer.Start()
+        Application.Run(context)
+    End Sub
+
+    ''' <summary>A real mouse click in the middle of the control, too late to make a double-click.</summary>
+    Public Sub Click(ByVal target As Control)
+        Threading.Thread.Sleep(SystemInformation.DoubleClickTime)
+        Dim middle As Drawing.Point = target.PointToScreen(New Drawing.Point(target.Width \ 2, target.Height \ 2))
+        Process.Start("xdotool", "mousemove " & middle.X & " " & middle.Y & " click 1").WaitForExit()
+        Pump()
+    End Sub
+
     ''' <summary>Runs the action and closes every message box it shows; gives their texts.</summary>
     Public Function Answering(ByVal action As Action) As List(Of String)
         Dim texts As New List(Of String)

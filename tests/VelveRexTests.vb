@@ -165,11 +165,13 @@ Public Class VelveRexTests
         Dim sorter As New ListViewColumnSorter() With {.SortColumn = 1, .Order = SortOrder.Ascending}
         Dim row = Function(value As String) New ListViewItem({"x", value})
         Assert.True(sorter.Compare(row("9"), row("10")) < 0)
+        Assert.True(sorter.Compare(row("1,234.50"), row("999.00")) > 0)
         Assert.True(sorter.Compare(row("02/01/2024"), row("10/01/2023")) > 0)
         Assert.True(sorter.Compare(row("beta"), row("Alfa")) > 0)
         Assert.True(sorter.Compare(New ListViewItem("x"), row("a")) < 0)
         sorter.Order = SortOrder.Descending
         Assert.True(sorter.Compare(row("9"), row("10")) > 0)
+        Assert.True(sorter.Compare(row("1,234.50"), row("999.00")) < 0)
         Assert.True(sorter.Compare(row("02/01/2024"), row("10/01/2023")) < 0)
         Assert.True(sorter.Compare(row("beta"), row("Alfa")) < 0)
     End Sub

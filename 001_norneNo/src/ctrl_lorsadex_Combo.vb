@@ -1012,7 +1012,7 @@ Imports Microsoft.VisualBasic.Compatibility
                 FILL_COMBO()
             End If
             ' When no item carries key "k" & value, m_ItemSelected is Nothing. The Else branch
-            ' then clears the text and sets the value back to 0, so while the list exists a value
+            ' then sets the value back to 0 and clears the text, so while the list exists a value
             ' not in it does not stay.
             If Not xfrm Is Nothing Then
                 xfrm.lstComboList.SelectedItems.Clear()
@@ -1024,8 +1024,8 @@ Imports Microsoft.VisualBasic.Compatibility
                     txtSelectie.SelectionStart = 0
                     m_ItemSelected.EnsureVisible()
                 Else
-                    txtSelectie.Text = ""
                     m_Value = 0
+                    txtSelectie.Text = ""
                 End If
             End If
         End Set
@@ -1562,7 +1562,6 @@ Imports Microsoft.VisualBasic.Compatibility
         If xfrm.lstComboList.FocusedItem Is Nothing Then Exit Sub
         m_Value = CLng(m_ItemSelected.Tag)
         m_Key = m_ItemSelected.Name
-        m_ItemSelected = xfrm.lstComboList.FocusedItem
         txtSelectie.Text = m_ItemSelected.Text
         crtItem = m_ItemSelected.Index + 1
         If bChange = False Then

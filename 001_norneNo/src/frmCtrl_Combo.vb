@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' <summary>
 ''' Drop-down window for lorsadex_ComboBox. Every exit path hides it rather than closing it, so the
 ''' same instance and its items serve the next drop-down. VisibleChanged then hands focus back to
-''' mObjParent.
+''' the parent's text box (userText).
 ''' </summary>
 Friend Class frmCtrl_Combo
 	Inherits System.Windows.Forms.Form
@@ -62,7 +62,7 @@ Friend Class frmCtrl_Combo
                 ' Both sides must pass the test. "9" against "10" sorts 9 first as numbers, while
                 ' "10" against "abc" falls through to text order.
                 If IsNumeric(s1) And IsNumeric(s2) Then
-                    compareResult = Val(s1).CompareTo(Val(s2))
+                    compareResult = CDbl(s1).CompareTo(CDbl(s2))
                 ElseIf IsDate(s1) And IsDate(s2) Then
                     compareResult = Date.Parse(s1).CompareTo(Date.Parse(s2))
                 Else
@@ -72,7 +72,7 @@ Friend Class frmCtrl_Combo
                 ' Every order other than Ascending lands here, including the initial None.
                 ' Swapping the operands reverses the order.
                 If IsNumeric(s1) And IsNumeric(s2) Then
-                    compareResult = Val(s2).CompareTo(Val(s1))
+                    compareResult = CDbl(s2).CompareTo(CDbl(s1))
                 ElseIf IsDate(s1) And IsDate(s2) Then
                     compareResult = Date.Parse(s2).CompareTo(Date.Parse(s1))
                 Else
@@ -114,7 +114,7 @@ Friend Class frmCtrl_Combo
         Dim shift As Short = eventArgs.KeyData \ &H10000
         ' Close the user to keep typing
         If (keycode = System.Windows.Forms.Keys.Escape Or keycode = System.Windows.Forms.Keys.Return Or keycode = System.Windows.Forms.Keys.Tab) AndAlso Me.Visible Then
-            ' Hiding raises VisibleChanged, which returns focus to the parent and stops the timer.
+            ' Hiding raises VisibleChanged, which returns focus to the parent's text box and stops the timer.
             Me.Hide()
         ElseIf keycode = System.Windows.Forms.Keys.Delete Then
             'Prohibit the deletion of text
@@ -294,6 +294,10 @@ Friend Class frmCtrl_Combo
             Me.Hide()
         End Try
     End Sub
+    Private Sub lstComboList_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles lstComboList.PreviewKeyDown
+        ' Tab is a dialog key for the list: taken as input, it reaches KeyDown and closes the form.
+        If e.KeyCode = System.Windows.Forms.Keys.Tab Then e.IsInputKey = True
+    End Sub
     Private Sub lstComboList_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstComboList.MouseLeave
     End Sub
     Private Sub lstComboList_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstComboList.MouseMove
@@ -323,7 +327,7 @@ Friend Class frmCtrl_Combo
     Private Sub frmCtrl_Combo_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
         ' Clearing the sorter means the next header click starts a fresh one at column 0.
         If Not Visible Then
-            mObjParent.Select()
+            userText.Focus()
             lvwColumnSorter = Nothing
         Else
             ' On show, the item matching the parent's value is focused and scrolled into view, as

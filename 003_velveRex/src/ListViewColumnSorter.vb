@@ -49,7 +49,7 @@ Public Class ListViewColumnSorter
             ' first, but "9" against "abc" falls back to text.
             If IsNumeric(item_v1) And IsNumeric(item_v2) Then
 
-                Compare = Val(item_v1).CompareTo(Val(item_v2))
+                Compare = CDbl(item_v1).CompareTo(CDbl(item_v2))
             ElseIf IsDate(item_v1) And IsDate(item_v2) Then
                 Compare = DateTime.Parse(item_v1).CompareTo(DateTime.Parse(item_v2))
             Else
@@ -59,7 +59,7 @@ Public Class ListViewColumnSorter
             ' Any order other than Ascending, None included, sorts descending.
             If IsNumeric(item_v1) And IsNumeric(item_v2) Then
 
-                Compare = Val(item_v2).CompareTo(Val(item_v1))
+                Compare = CDbl(item_v2).CompareTo(CDbl(item_v1))
             ElseIf IsDate(item_v1) And IsDate(item_v2) Then
 
                 Compare = DateTime.Parse(item_v2).CompareTo(DateTime.Parse(item_v1))
