@@ -9,19 +9,19 @@ Public Class LanviBexTests
     <Fact>
     Public Sub L1_NumBox_formats_the_value_and_groups_typed_digits_keeping_the_caret()
         Dim number As New NumBox() With {.NoDecimalDigits = 2}
-        Dim host As Form = Show(number)
+        Dim host As Form = Show(New TextBox(), number)
         number.Value = 1234.5
         Assert.Equal("1,234.50", number.TextValue)
         Dim changes As Integer = 0
         AddHandler number.Change, Sub(s, e) changes += 1
 
-        Box(number).Focus()
-        Pump()
-        Type(Box(number), "12345")
+        Keyboard("Tab 1 2 3 4 5")
         Assert.Equal("12,345.00", number.TextValue)
         Assert.Equal(6, number.SelStart)
         Assert.Equal(12345, number.Value)
         Assert.True(changes > 0)
+        Keyboard("Home Right 9 8 7")
+        Assert.Equal("19,872,345.00", number.TextValue)
         host.Close()
     End Sub
 
@@ -37,6 +37,8 @@ Public Class LanviBexTests
         Assert.Equal("12.50", number.TextValue)
         Type(Box(number), ".")
         Assert.Equal("125.00", number.TextValue)
+        Keyboard("Home minus Right Right Right Delete")
+        Assert.Equal("-125.00", number.TextValue)
 
         Box(number).Text = ""
         Raise(Box(number), "OnLeave", EventArgs.Empty)
@@ -78,8 +80,10 @@ Public Class LanviBexTests
         Raise(number, "OnLeave", EventArgs.Empty)
         Assert.Equal("-12.34", number.Text)
 
-        number.Text = "42"
-        Assert.Equal(42, number.IntValue)
+        number.Text = "1234"
+        Raise(number, "OnLeave", EventArgs.Empty)
+        Assert.Equal("1,234.00", number.Text)
+        Assert.Equal(1234, number.IntValue)
         number.Text = "abc"
         Raise(number, "OnLeave", EventArgs.Empty)
         Assert.Equal("0.00", number.Text)

@@ -107,8 +107,10 @@ Public Module Screen
         Dim tool As Process = Process.Start("xdotool", "mousemove 1100 750 key " & keys)
         Dim context As New ApplicationContext()
         Dim timer As New Timer() With {.Interval = 50}
+        Dim ticksAfter As Integer = 0
         AddHandler timer.Tick, Sub()
-                                   If tool.HasExited Then timer.Stop() : context.ExitThread()
+                                   If tool.HasExited Then ticksAfter += 1
+                                   If ticksAfter = 3 Then timer.Stop() : context.ExitThread()
                                End Sub
         timer.Start()
         Application.Run(context)

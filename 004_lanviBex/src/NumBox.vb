@@ -149,7 +149,7 @@ bye:
             End If
             If IsChrDecimal(Mid(cInitial, pAux, 1)) Then
                 fl = True
-                KeyCode = 0
+                eventArgs.SuppressKeyPress = True
                 Exit Sub
             End If
         End If
@@ -297,7 +297,7 @@ bye: sbHandler("T_KeyPress", Err.Number, Err.Description)
             TxtNumFormat(sIni2, pIniNew, S1, PFin)
             If sIni2 <> S1 Then
                 T1.Text = S1
-                T1.SelectionStart = PFin
+                T1.Select(PFin, 0)
             End If
         End If
         If Not fl Then

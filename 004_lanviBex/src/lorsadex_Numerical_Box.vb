@@ -86,8 +86,8 @@ OK:
 
     Public ReadOnly Property IntValue() As Integer
         Get
-            ' Default parsing accepts only a sign and digits, so text with separators throws.
-            IntValue = Int32.Parse(Me.Text)
+            ' The number style takes the group and decimal separators that the box writes on leave.
+            IntValue = Int32.Parse(Me.Text, Globalization.NumberStyles.Number)
         End Get
     End Property
 
