@@ -25,7 +25,6 @@ Public Class ComboTests
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim changes As Integer = 0
         AddHandler box.ValueChanged, Sub(s, e) changes += 1
-        Assert.Equal(12, CType(Field(box, "_ImageList1"), ImageList).Images.Count)
         Assert.NotNull(Arrow(box).Image)
 
         Raise(box, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))

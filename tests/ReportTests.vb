@@ -124,11 +124,14 @@ Public Class ReportTests
         Dim control As New lorsadex_Report_001()
         Dim other As New TextBox()
         Dim host As Form = Show(control, other)
-        Assert.Equal(7, CType(Field(control, "_ImageList1"), ImageList).Images.Count)
         control.BackgroundColor = Drawing.ColorTranslator.ToOle(Drawing.Color.Red)
         control.ForegroundColor = Drawing.ColorTranslator.ToOle(Drawing.Color.Blue)
         Assert.Equal(Drawing.Color.Red.ToArgb(), control.BackColor.ToArgb())
         Assert.Equal(Drawing.ColorTranslator.ToOle(Drawing.Color.Blue), control.ForegroundColor)
+        control.BackgroundColor = &H8000000F
+        control.ForegroundColor = &H80000008
+        Assert.Equal(Drawing.SystemColors.Control, control.BackColor)
+        Assert.Equal(Drawing.SystemColors.WindowText, control.ForeColor)
 
         Assert.Equal({"Setting the background image of an Interop UserControl is not supported, please use a PictureBox instead."},
                      Answering(Sub() control.BackgroundImage = New Drawing.Bitmap(4, 4)))

@@ -32,10 +32,13 @@ Public Class Database
         Return folder
     End Function
 
-    Public Function Scalar(ByVal sql As String) As Object
+    ''' <summary>The first column of the first row; a detail id given binds to @IdDet.</summary>
+    Public Function Scalar(ByVal sql As String, Optional ByVal idDet As Long = 0) As Object
         Using connection As New SqlClient.SqlConnection(ConnectionString)
             connection.Open()
-            Return New SqlClient.SqlCommand(sql, connection).ExecuteScalar()
+            Dim command As New SqlClient.SqlCommand(sql, connection)
+            If idDet <> 0 Then command.Parameters.AddWithValue("@IdDet", idDet)
+            Return command.ExecuteScalar()
         End Using
     End Function
 

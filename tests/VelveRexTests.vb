@@ -82,8 +82,8 @@ Public Class VelveRexTests
         Find(host, "txtDescriere").Text = "A doua"
         Assert.True(loaded.Salvare(mDatabase.ConnectionString, 9, edit, False))
         Assert.Equal(id, loaded.IdDet)
-        Assert.Equal(5L, CLng(mDatabase.Scalar("Select count(*) from Detalii_Valori where IdDet = " & id & " and Stare = 0")))
-        Assert.Equal("A doua", mDatabase.Scalar("Select Valoare from Detalii_Valori where IdDet = " & id & " and Stare = -1 and IdTipDetaliu = 1"))
+        Assert.Equal(5L, CLng(mDatabase.Scalar("Select count(*) from Detalii_Valori where IdDet = @IdDet and Stare = 0", id)))
+        Assert.Equal("A doua", mDatabase.Scalar("Select Valoare from Detalii_Valori where IdDet = @IdDet and Stare = -1 and IdTipDetaliu = 1", id))
         host.Dispose()
     End Sub
 
@@ -157,7 +157,7 @@ Public Class VelveRexTests
         Dim up = Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().FirstOrDefault(Function(n) n.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up AndAlso n.GetPhysicalAddress().ToString() <> "")
         Assert.Equal(If(up Is Nothing, "", up.GetPhysicalAddress().ToString()), util.GET_MAC_ADRESS())
         Dim ip As String = util.GET_IP_ADRESS()
-        Assert.Contains(ip, Net.Dns.GetHostEntry(Net.Dns.GetHostName()).AddressList.Where(Function(a) a.AddressFamily = Net.Sockets.AddressFamily.InterNetwork).Select(Function(a) a.ToString()).Concat({""}))
+        Assert.Contains(ip, Net.Dns.GetHostEntry(Net.Dns.GetHostName()).AddressList.Where(Function(a) a.AddressFamily = Net.Sockets.AddressFamily.InterNetwork).Select(Function(a) a.ToString()))
     End Sub
 
     <Fact>

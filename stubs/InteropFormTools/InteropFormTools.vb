@@ -44,7 +44,14 @@ Namespace Microsoft.InteropFormTools
             Return System.Drawing.ColorTranslator.ToOle(color)
         End Function
 
+        ''' <summary>The Windows system colours by index, as an OLE colour with the high bit set names them.</summary>
+        Private Shared ReadOnly SystemColorNames() As String = {"ScrollBar", "Desktop", "ActiveCaption", "InactiveCaption", "Menu", "Window", "WindowFrame", "MenuText", "WindowText",
+            "ActiveCaptionText", "ActiveBorder", "InactiveBorder", "AppWorkspace", "Highlight", "HighlightText", "Control", "ControlDark", "GrayText", "ControlText",
+            "InactiveCaptionText", "ControlLightLight", "ControlDarkDark", "ControlLight", "InfoText", "Info", "", "HotTrack", "GradientActiveCaption",
+            "GradientInactiveCaption", "MenuHighlight", "MenuBar"}
+
         Public Shared Function GetColorFromOleColor(ByVal oleColor As Integer) As System.Drawing.Color
+            If oleColor < 0 Then Return System.Drawing.Color.FromName(SystemColorNames(oleColor And &HFF))
             Return System.Drawing.ColorTranslator.FromOle(oleColor)
         End Function
 
