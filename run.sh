@@ -23,7 +23,8 @@ unset LC_ALL
 case "${1:-test}" in
 test)
     runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-    xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/Tests.dll -noshadow
+    # A run that hangs (seen once under Mono's message loops) is stopped after 300 s with exit code 124.
+    xvfb-run -a -s "-screen 0 1280x1024x24" timeout 300 mono "$runner" tests/bin/Debug/Tests.dll -noshadow
     ;;
 example)
     shift
