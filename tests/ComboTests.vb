@@ -81,19 +81,22 @@ Public Class ComboTests
     Public Sub N1_a_header_click_sorts_the_list_and_a_second_click_reverses_it()
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
-        box.Prepare_DropDown(0, True)
-        Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Dim header As New Drawing.Point(30, 5)
+        Click(Arrow(box))
+        Click(DropDownList(box), header)
         Assert.Equal({"Cinci", "Sapte", "Sase"}, Texts(box))
-        Raise(DropDownList(box), "OnColumnClick", New ColumnClickEventArgs(0))
+        Click(DropDownList(box), header)
         Assert.Equal({"Sase", "Sapte", "Cinci"}, Texts(box))
+        Keyboard("Escape")
 
         Dim amounts As New lorsadex_ComboBox()
         host.Controls.Add(amounts)
+        amounts.Top = box.Bottom + 10
         For Each amount As String In {"1,234.50", "999.00", "87.25", "12,000.00"}
             amounts.Add(Key:="k" & amount, Text:=amount, Tag:=CInt(CDbl(amount)))
         Next
-        amounts.Prepare_DropDown(0, True)
-        Raise(DropDownList(amounts), "OnColumnClick", New ColumnClickEventArgs(0))
+        Click(Arrow(amounts))
+        Click(DropDownList(amounts), header)
         Assert.Equal({"87.25", "999.00", "1,234.50", "12,000.00"}, Texts(amounts))
         host.Close()
     End Sub
@@ -148,6 +151,7 @@ Public Class ComboTests
         Dim host As Form = Nothing
         Dim box As lorsadex_ComboBox = Combo(host)
         Dim text As TextBox = CType(Field(box, "_txtSelectie"), TextBox)
+        box.Add(Key:="k12", Text:="Doisprezece", Tag:=12)
         Dim changes As Integer = 0
         AddHandler box.ValueChanged, Sub(s, e) changes += 1
         Type(text, "SAS")
@@ -160,6 +164,9 @@ Public Class ComboTests
         Click(Arrow(box))
         Assert.Equal(6, box.Value)
         Assert.Equal("Sase", box.Text)
+        Assert.Equal(1, DropDownList(box).SelectedItems.Count)
+        Keyboard("Down")
+        Assert.Equal("Doisprezece", box.Text)
         Keyboard("Escape")
 
         changes = 0

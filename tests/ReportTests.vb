@@ -59,6 +59,7 @@ Public Class ReportTests
         Press(text, Keys.Enter)
         Assert.True(CType(Field(partner, "_xfrm"), Form).Visible)
         Assert.Equal({"Alba Trans SA|RO222", "Alfa Construct SRL|RO111"}, Texts(partner))
+        Assert.Equal({"2", "k2", "Alba Trans SA"}, {CStr(partner.Value), partner.Key, partner.Text})
 
         partner.Value = 3
         Assert.Equal("Beta Market SRL", partner.Text)

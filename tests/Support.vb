@@ -119,11 +119,11 @@ Public Module Screen
         Application.Run(context)
     End Sub
 
-    ''' <summary>A real mouse click in the middle of the control, too late to make a double-click.</summary>
-    Public Sub Click(ByVal target As Control)
+    ''' <summary>A real mouse click at a point of the control (its middle if none), too late to make a double-click.</summary>
+    Public Sub Click(ByVal target As Control, Optional ByVal at As Drawing.Point = Nothing)
         Threading.Thread.Sleep(SystemInformation.DoubleClickTime)
-        Dim middle As Drawing.Point = target.PointToScreen(New Drawing.Point(target.Width \ 2, target.Height \ 2))
-        Process.Start("xdotool", "mousemove " & middle.X & " " & middle.Y & " click 1").WaitForExit()
+        Dim spot As Drawing.Point = target.PointToScreen(If(at.IsEmpty, New Drawing.Point(target.Width \ 2, target.Height \ 2), at))
+        Process.Start("xdotool", "mousemove " & spot.X & " " & spot.Y & " click 1").WaitForExit()
         Pump()
     End Sub
 

@@ -562,6 +562,9 @@ Imports Microsoft.VisualBasic.Compatibility
                 ' selection replaced. The second search looks at item text only, so a match found
                 ' only in a subitem leaves m_ItemSelected Nothing.
                 If xfrm.lstComboList.FindItemWithText(strKeyPress, True, 0, True) Is Nothing = False Then
+                    ' Until the list is first shown SelectedItems stays empty and Clear leaves the
+                    ' earlier match selected, so that match is deselected first.
+                    If Not m_ItemSelected Is Nothing Then m_ItemSelected.Selected = False
                     xfrm.lstComboList.SelectedItems.Clear()
                     m_ItemSelected = xfrm.lstComboList.FindItemWithText(strKeyPress, False, 0, True)
                     If m_ItemSelected Is Nothing = False Then

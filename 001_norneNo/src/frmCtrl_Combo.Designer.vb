@@ -5,8 +5,6 @@ Partial Class frmCtrl_Combo
         MyBase.New()
         'This call is required by the Windows Form Designer.
         InitializeComponent()
-        'The list keeps MultiSelect off only once its handle exists.
-        lstComboList.Handle.ToInt32()
     End Sub
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
