@@ -169,11 +169,23 @@ Public Class ComboTests
         Assert.Equal("Doisprezece", box.Text)
         Keyboard("Escape")
 
+        ' Delete on a typed match before the list's first show, then the list opened.
+        box = Combo(host)
+        text = CType(Field(box, "_txtSelectie"), TextBox)
+        AddHandler box.ValueChanged, Sub(s, e) changes += 1
+        Type(text, "S")
+        Assert.Equal(7, box.Value)
         changes = 0
         Press(text, Keys.Delete)
         Assert.Equal(0, box.Value)
         Assert.Equal("", box.Text)
         Assert.True(changes > 0)
+        Click(Arrow(box))
+        Assert.Equal(0, box.Value)
+        Assert.Equal("", box.Text)
+        Assert.Equal(0, DropDownList(box).SelectedItems.Count)
+        Keyboard("Escape")
+        Assert.Equal(0, box.Value)
         host.Close()
     End Sub
 

@@ -804,10 +804,12 @@ Imports Microsoft.VisualBasic.Compatibility
                     strKeyPress = ""
                 End If
                 ' Delete clears value, key, tag, text and list selection, then raises ValueChanged
-                ' even if the value was already 0.
+                ' even if the value was already 0. Until the list is first shown Clear leaves the
+                ' earlier match selected, so that match is deselected first.
                 txtSelectie.Tag = 0
                 m_Value = 0
                 m_Key = ""
+                If Not m_ItemSelected Is Nothing Then m_ItemSelected.Selected = False
                 m_ItemSelected = Nothing
                 txtSelectie.Text = ""
                 If Not xfrm Is Nothing Then
