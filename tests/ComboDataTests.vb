@@ -51,6 +51,17 @@ Public Class ComboDataTests
             Assert.True(list.Visible)
             host.Close()
         Next
+
+        ' With the first column hidden, a null text shows blank and the rows after it still load.
+        Dim nulls As New ListView() With {.View = View.Details}
+        Dim nullsHost As Form = Show(nulls)
+        Using connection As New SqlClient.SqlConnection(mDatabase.ConnectionString)
+            connection.Open()
+            Dim reader As SqlClient.SqlDataReader = New SqlClient.SqlCommand("Select p.IdPartener, j.NrDocument from ap_Parteneri p left join FIN_Jurnal j on j.IdPartener = p.IdPartener and j.TipJurnal = 2 where p.IdPartener in (1, 2) order by p.IdPartener", connection).ExecuteReader()
+            Assert.Empty(Answering(Sub() Call New clsMain().FillListView(nulls, reader, False)))
+        End Using
+        Assert.Equal({"", "C001"}, nulls.Items.Cast(Of ListViewItem).Select(Function(x) x.Text).ToArray())
+        nullsHost.Close()
     End Sub
 
 End Class

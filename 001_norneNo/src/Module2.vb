@@ -40,7 +40,7 @@ Module Module2
     ' were successful.
     Public Declare Function DestroyWindow Lib "user32" (ByVal hwnd As Integer) As Integer
 
-    Public Declare Sub MoveMemory Lib "KERNEL32" Alias "RtlMoveMemory" (ByRef pDest As Object, ByRef pSource As Object, ByVal dwLength As Integer)
+    Public Declare Sub MoveMemory Lib "KERNEL32" Alias "RtlMoveMemory" (ByRef pDest As Short, ByRef pSource As Integer, ByVal dwLength As Integer)
     Private Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As POINTAPI) As Integer
 
     Public Declare Sub InitCommonControls Lib "comctl32.dll" ()

@@ -63,6 +63,7 @@ Public Class clsMain
         MyListView.Visible = False
         MyListView.Clear()
 
+        Try
         For i = iFromColumn To myData.FieldCount - 1
             ' When the first column is hidden, column 0 gets no header. The column and subitem
             ' counts then line up with the fields from index 1 onward.
@@ -81,14 +82,13 @@ Public Class clsMain
 
             MyListView.Columns.Add(oLstColHeader)
         Next
-        Try
             While myData.Read
                 If bShowFirstColumn Then
                     ' Column 0 always supplies the item key ("k" plus its value) and the Tag, even
-                    ' when it is not displayed.
-                    oLstItm = MyListView.Items.Add("k" & myData.Item(0), myData.Item(0), "")
+                    ' when it is not displayed. Joined to "", a null text shows blank.
+                    oLstItm = MyListView.Items.Add("k" & myData.Item(0), "" & myData.Item(0), "")
                 Else
-                    oLstItm = MyListView.Items.Add("k" & myData.Item(0), myData.Item(1), "")
+                    oLstItm = MyListView.Items.Add("k" & myData.Item(0), "" & myData.Item(1), "")
                 End If
                 oLstItm.Tag = myData.Item(0)
 

@@ -1588,7 +1588,9 @@ Imports Microsoft.VisualBasic.Compatibility
                 xfrm.Parent_hwnd = Me.Handle.ToInt32
             End If
         End If
-        'UPGRADE_NOTE: Object xfrm may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v10.0/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        ' Disposed first, so a list still shown closes with it and its window is not left to the
+        ' garbage collector.
+        If Not xfrm Is Nothing Then xfrm.Dispose()
         xfrm = Nothing
         bFillCombo = False
         strKeyPress = ""
@@ -1693,6 +1695,8 @@ Imports Microsoft.VisualBasic.Compatibility
             conDB = Nothing
 
         Catch SqlError As SqlException
+            ' After a failed query the connection is still open; closing it closes the reader too.
+            conDB.Close()
             Call System.Windows.Forms.MessageBox.Show(SqlError.ToString)
         End Try
 

@@ -278,6 +278,9 @@ Friend Class frmCtrl_Combo
     End Sub
     Private Sub lstComboList_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstComboList.MouseDoubleClick
         Dim selItem As ListView.SelectedListViewItemCollection = lstComboList.SelectedItems
+        ' The same double-click also raises DoubleClick, which has already handed the item on and
+        ' hidden the form.
+        If Not Visible Then Exit Sub
         Try
             ' If no item selected Then exit
             If selItem Is Nothing Then Exit Sub

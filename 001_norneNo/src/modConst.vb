@@ -24,7 +24,7 @@ Module modConst
     Public Const HWND_NOTOPMOST As Short = -2
     Public Const SWP_NOMOVE As Integer = &H2
     Public Const SWP_NOSIZE As Integer = &H1
-    Public Const TOPMOST_FLAGS As Boolean = True
+    Public Const TOPMOST_FLAGS As Integer = SWP_NOMOVE Or SWP_NOSIZE
 
     'SetLayeredWindowAttributes constants
     Public Const ERROR_SUCCESS As Short = 0

@@ -204,12 +204,12 @@ Le:     ' White
 
         If (tOrientation) = clsMain.MyOrientation.pbHorizontal Then
             DrawGradient(cHdc, X, Y, X2, Fix(Y2 / 2) + 1, GetRGBColors(Color1), GetRGBColors(Color2), 1)
-            ' The second half starts at Y2 minus half the height, whatever Y is. With Y = 0 and Y2
+            ' The second half starts half the height above the bottom, Y + Y2. With Y = 0 and Y2
             ' = 11 the halves cover 0 to 6 and 6 to 11.
-            DrawGradient(cHdc, X, Y2 - Fix(Y2 / 2), X2, Fix(Y2 / 2), GetRGBColors(Color2), GetRGBColors(Color3), 1)
+            DrawGradient(cHdc, X, Y + Y2 - Fix(Y2 / 2), X2, Fix(Y2 / 2), GetRGBColors(Color2), GetRGBColors(Color3), 1)
         ElseIf (tOrientation) = clsMain.MyOrientation.pbVertical Then
             DrawGradient(cHdc, X, Y, Fix(X2 / 2) + 1, Y2, GetRGBColors(Color1), GetRGBColors(Color2), 0)
-            DrawGradient(cHdc, X2 - Fix(X2 / 2), Y, Fix(X2 / 2), Y2, GetRGBColors(Color2), GetRGBColors(Color3), 0)
+            DrawGradient(cHdc, X + X2 - Fix(X2 / 2), Y, Fix(X2 / 2), Y2, GetRGBColors(Color2), GetRGBColors(Color3), 0)
         End If
 
     End Sub

@@ -138,7 +138,7 @@ Module modReg
         lResult = RegQueryValueEx(lKeyID, strValueName, 0, lDataType, 0, lBufferSize)
 
         If lResult = ERROR_SUCCESS Then
-            If lDataType = REG_BINARY Then
+            If lDataType = REG_BINARY And lBufferSize > 0 Then
                 ReDim sBuffer(lBufferSize - 1)
                 lResult = RegQueryValueEx(lKeyID, strValueName, 0, lDataType, sBuffer(0), lBufferSize)
                 GetSettingByte = VB6.CopyArray(sBuffer)

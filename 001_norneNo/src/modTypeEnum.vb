@@ -125,7 +125,7 @@ Module modTypeEnum
     ''' </summary>
     Public Enum StartWindowState
         START_HIDDEN = 0
-        START_NORMAL = 4
+        START_NORMAL = 1
         START_MINIMIZED = 2
         START_MAXIMIZED = 3
     End Enum
