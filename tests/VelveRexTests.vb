@@ -149,6 +149,16 @@ Public Class VelveRexTests
         Assert.Equal(0, result)
         Assert.Contains("NoSuchTable", Assert.Single(messages))
         Assert.Equal(0L, CLng(mDatabase.Scalar("Select count(*) from Account where IdAccount = 92")))
+
+        ' A script splits into batches only at lines that hold GO alone.
+        Dim script As String = "Insert into Account values (93, N'GO1', N'CATEGORY')" & vbCrLf & "GO" & vbCrLf & "Update Account set Description = N'a~b' where IdAccount = 93"
+        Using connection As New SqlClient.SqlConnection(mDatabase.ConnectionString)
+            connection.Open()
+            Dim transaction As SqlClient.SqlTransaction = connection.BeginTransaction()
+            Assert.True(GetType(clsUtil).Assembly.GetType("velveRex.modMain").GetMethod("ExecuteSQLScript").Invoke(Nothing, {connection, transaction, script}))
+            transaction.Commit()
+        End Using
+        Assert.Equal("GO1 a~b", mDatabase.Scalar("Select AccountNr + ' ' + Description from Account where IdAccount = 93"))
     End Sub
 
     <Fact>

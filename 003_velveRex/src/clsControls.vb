@@ -55,9 +55,10 @@ Public Class clsControls
     ''' order. On any error the message is shown and the list keeps the items added so far.
     ''' </summary>
     Public Sub New(ByVal strSQL As String, ByVal strConectare As String, ByVal controls As Object, ByVal mySettings As clsDBSettings)
+        Dim sqlConnect As System.Data.SqlClient.SqlConnection = Nothing
         Try
 
-            Dim sqlConnect As New System.Data.SqlClient.SqlConnection(strConectare)
+            sqlConnect = New System.Data.SqlClient.SqlConnection(strConectare)
             Dim myDR As System.Data.SqlClient.SqlDataReader
             sqlConnect.Open()
 
@@ -83,15 +84,18 @@ Public Class clsControls
             sqlConnect = Nothing
 
         Catch ex As Exception
+            ' Closing the connection also closes a reader left open by the failure.
+            If Not sqlConnect Is Nothing Then sqlConnect.Close()
             MsgBox(ex.Message)
         End Try
     End Sub
     Public Sub New(ByVal strSQL As String, ByVal IdDetaliu As Long, ByVal strConectare As String, ByVal controls As Object, ByVal mySettings As clsDBSettings)
+        Dim sqlConnect As System.Data.SqlClient.SqlConnection = Nothing
         Try
             ' Set before the query so IdDet holds the detail id even when loading fails.
             mvarIdDet = IdDetaliu
 
-            Dim sqlConnect As New System.Data.SqlClient.SqlConnection(strConectare)
+            sqlConnect = New System.Data.SqlClient.SqlConnection(strConectare)
             Dim myDR As System.Data.SqlClient.SqlDataReader
             sqlConnect.Open()
 
@@ -117,6 +121,8 @@ Public Class clsControls
             sqlConnect = Nothing
 
         Catch ex As Exception
+            ' Closing the connection also closes a reader left open by the failure.
+            If Not sqlConnect Is Nothing Then sqlConnect.Close()
             MsgBox(ex.Message)
         End Try
         mySettings = Nothing

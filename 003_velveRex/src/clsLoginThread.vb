@@ -77,7 +77,7 @@ Public Class clsLoginThread
     ''' </summary>
     Public Sub ThreadProc()
 
-        Dim sqlConnect As SqlConnection
+        Dim sqlConnect As SqlConnection = Nothing
 
 
         Dim sqlComm As SqlCommand
@@ -135,6 +135,8 @@ Public Class clsLoginThread
             End While
         Catch ex As Exception
             mConectat = False
+            ' Closing the connection also closes a reader left open by the failure.
+            If Not sqlConnect Is Nothing Then sqlConnect.Close()
             MsgBox(ex.Message, MsgBoxStyle.Critical, "net.ERP.Login")
         Finally
             ' Raised on success, cancel and error alike, on the thread running ThreadProc.

@@ -59,11 +59,9 @@ Module modMain
                 .Transaction = xTransaction
 
                 Dim bat As String = txtSQL
-                ' Every uppercase "GO" in the text becomes a batch break, and any "~" already
-                ' present also splits. Each piece then runs as its own command.
-                bat = Replace(bat, "GO", "~")
-                Dim textSplitChars As Char() = "~"
-                Dim stringSplitted As String() = bat.Split(textSplitChars)
+                ' Every line that holds only an uppercase "GO" is a batch break. Each piece then
+                ' runs as its own command.
+                Dim stringSplitted As String() = System.Text.RegularExpressions.Regex.Split(bat, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
                 For i As Int32 = 0 To UBound(stringSplitted)
                     .CommandText = stringSplitted(i)
                     .ExecuteNonQuery()
@@ -120,20 +118,21 @@ Module modMain
     End Function
 
     ''' <summary>
-    ''' Only a SqlException returns Nothing. The caller closes the reader, and the connection opened
-    ''' here is not closed.
+    ''' Only a SqlException returns Nothing. The caller closes the reader, which closes the
+    ''' connection opened here too.
     ''' </summary>
     Public Function FILL_DataReader(ByVal sSQLConexiune As String, ByVal strString As String) As SqlDataReader
-            Dim cn As SqlConnection
+            Dim cn As SqlConnection = Nothing
             Dim cmd As New SqlCommand(strString)
             Dim dr As SqlDataReader
             Try
                 cn = New SqlConnection(sSQLConexiune)
                 cn.Open()
                 cmd.Connection = cn
-                dr = cmd.ExecuteReader()
+                dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
                 Return dr
             Catch eSql As SqlException
+            cn.Close()
             Return Nothing
         End Try
     End Function
