@@ -22,6 +22,11 @@ Public Class LanviBexTests
         Assert.True(changes > 0)
         Keyboard("Home Right 9 8 7")
         Assert.Equal("19,872,345.00", number.TextValue)
+
+        number.Alignment = Drawing.ContentAlignment.TopLeft
+        Assert.Equal(HorizontalAlignment.Left, Box(number).TextAlign)
+        number.Alignment = Drawing.ContentAlignment.TopRight
+        Assert.Equal(Drawing.ContentAlignment.TopRight, number.Alignment)
         host.Close()
     End Sub
 
@@ -64,6 +69,21 @@ Public Class LanviBexTests
         Assert.Empty(Answering(Sub() Raise(Box(number), "OnValidating", valid)))
         Assert.False(valid.Cancel)
         host.Dispose()
+
+        ' Where the decimal separator is a comma, the fraction still counts against the maximum.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ro-RO")
+        Try
+            Dim comma As New NumBox() With {.NoDecimalDigits = 2, .ValueMax = 100}
+            host = Show(comma)
+            Box(comma).Focus()
+            Pump()
+            comma.Value = 100.5
+            Assert.Equal({"Numarul introdus (100,50) este prea mare!" & vbLf & vbLf & "MAXIMUL ADMIS: 100,00"}, Answering(Sub() Raise(Box(comma), "OnValidating", New ComponentModel.CancelEventArgs())))
+            host.Dispose()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
@@ -79,6 +99,8 @@ Public Class LanviBexTests
         Assert.Equal(-12.34D, number.DecimalValue)
         Raise(number, "OnLeave", EventArgs.Empty)
         Assert.Equal("-12.34", number.Text)
+        number.Text = "-"
+        Assert.Equal(-12.34, number.Value)
 
         number.Text = "1234"
         Raise(number, "OnLeave", EventArgs.Empty)

@@ -341,18 +341,18 @@ bye: sbHandler("T_LostFocus", Err.Number, Err.Description)
         Dim cText As String
         cText = T1.Text
         ' The group separator is taken to be whichever of "." and "," is not the decimal
-        ' separator, and it is stripped before Val.
+        ' separator, and it is stripped before CDbl, which reads the decimal separator.
         If ctDecSep = "," Then
             cText = Replace(cText, ".", "")
         Else
             cText = Replace(cText, ",", "")
         End If
 
-        If Val(cText) < ctMin Then
+        If CDbl(cText) < ctMin Then
             MsgBox("Numarul introdus (" & T1.Text & ") este prea mic!" & vbLf & vbLf & "MINIMUL ADMIS: " & FormatNumber(ctMin, ctNrDec), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Validare")
             ' Cancelling keeps focus in the box until the number is within ctMin to ctMax.
             Cancel = True
-        ElseIf Val(cText) > ctMax Then
+        ElseIf CDbl(cText) > ctMax Then
             MsgBox("Numarul introdus (" & T1.Text & ") este prea mare!" & vbLf & vbLf & "MAXIMUL ADMIS: " & FormatNumber(ctMax, ctNrDec), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Validare")
             Cancel = True
         End If
@@ -445,12 +445,14 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
 
     Public Property Alignment() As System.Drawing.ContentAlignment
         Get
-            Dim al As System.Drawing.ContentAlignment = T1.TextAlign
+            ' The text box aligns only horizontally: Left, Right and Center read back as the top row.
+            Dim al As System.Drawing.ContentAlignment = Choose(T1.TextAlign + 1, System.Drawing.ContentAlignment.TopLeft, System.Drawing.ContentAlignment.TopRight, System.Drawing.ContentAlignment.TopCenter)
             Return al
         End Get
         Set(ByVal Value As System.Drawing.ContentAlignment)
             If IsDBNull(Value) Then Value = 0
-            T1.TextAlign = CType(Value, System.Windows.Forms.HorizontalAlignment)
+            ' The left column of the alignments (&H111) is Left, the middle one (&H222) Center, the rest Right.
+            T1.TextAlign = IIf(Value And &H111, System.Windows.Forms.HorizontalAlignment.Left, IIf(Value And &H222, System.Windows.Forms.HorizontalAlignment.Center, System.Windows.Forms.HorizontalAlignment.Right))
             RaiseEvent AlignmentChange()
         End Set
     End Property

@@ -12,7 +12,8 @@ Public Class lorsadex_Numerical_Box
 
     Public Property Value() As Double
         Get
-            mvarValue = CDbl(Me.Text)
+            ' A partial entry (empty, a lone minus or separator) keeps the last parsed value.
+            If IsNumeric(Me.Text) Then mvarValue = CDbl(Me.Text)
             Value = mvarValue
         End Get
         Set(ByVal Value As Double)
@@ -51,8 +52,9 @@ Public Class lorsadex_Numerical_Box
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
         MyBase.OnKeyPress(e)
         Dim keypressed As String = e.KeyChar.ToString()
-        ' A minus sign is refused when one is already present, unless the caret is at position 0.
-        If InStr(1, Me.Text, negativeSign, CompareMethod.Text) >= 1 AndAlso (keypressed.Equals(negativeSign) And Me.SelectionStart <> 0) Then
+        ' A minus sign is refused when one is already present, unless a selection from position 0
+        ' replaces it.
+        If InStr(1, Me.Text, negativeSign, CompareMethod.Text) >= 1 AndAlso (keypressed.Equals(negativeSign) And (Me.SelectionStart <> 0 Or Me.SelectionLength = 0)) Then
             e.Handled = True
             Exit Sub
         End If
