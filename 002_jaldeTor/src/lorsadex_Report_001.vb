@@ -314,7 +314,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
 
     Private Sub cbutCautare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbutCautare.Click
         Dim rst As Recordset = New Recordset
-        Dim cn As Connection
+        Dim cn As Connection = Nothing
         Dim lProcent, lCount As Long
 
         Try
@@ -391,6 +391,8 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
             End If
 
             rpt.Database.Tables(0).SetDataSource(rst)
+            ' The report shown so far is released before the new one takes its place.
+            If Not CrystalReportViewer1.ReportSource Is Nothing Then CrystalReportViewer1.ReportSource.Dispose()
             CrystalReportViewer1.ReportSource = rpt
 
             CrystalReportViewer1.Zoom(1)
@@ -400,6 +402,9 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
             cn = Nothing
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            ' A report name that matches no branch, or a failure, leaves the connection open.
+            If Not cn Is Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -424,7 +429,8 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
         lngNrRecord = 0
         If Not rst Is Nothing Then
             While rst.Read
-
+                ' Cleared first, so a name missing from Section2 changes no other object's caption.
+                lzText = Nothing
                 ' Each row of ProcTaxe_Versiuni_Detalii names a report object in Section2
                 ' (FieldName) and gives it the caption in FieldText. So the header captions change
                 ' with the chosen journal version.
