@@ -189,7 +189,7 @@ Imports Microsoft.VisualBasic.Compatibility
     Private m_FirstfromListSelected As Boolean
     Private m_MinDate As Date
     Private m_MaxDate As Date
-    Private m_ViewType As Module2.lorsadexViewType
+    Private m_ViewType As modHelpers.lorsadexViewType
     Private m_ValueDate As Date
     Private m_Value As Long
     ''' <summary>
@@ -409,11 +409,11 @@ Imports Microsoft.VisualBasic.Compatibility
 
         ' In combo view the text box is read-only. Typed keys build the search prefix in KeyDown
         ' instead of editing the text.
-        txtSelectie.ReadOnly = m_ViewType = Module2.lorsadexViewType.ViewCombo
+        txtSelectie.ReadOnly = m_ViewType = modHelpers.lorsadexViewType.ViewCombo
 
-        tmrFocusT.Enabled = (m_ViewType = Module2.lorsadexViewType.ViewDate)
+        tmrFocusT.Enabled = (m_ViewType = modHelpers.lorsadexViewType.ViewDate)
 
-        If m_ViewType = Module2.lorsadexViewType.ViewDate Then
+        If m_ViewType = modHelpers.lorsadexViewType.ViewDate Then
             txtSelectie.SelectionStart = 0
             txtSelectie.SelectionLength = Len(txtSelectie.Text)
         End If
@@ -425,7 +425,7 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' open list is hidden.
     ''' </summary>
     Private Sub txtSelectie_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSelectie.Leave
-        If m_ViewType = Module2.lorsadexViewType.ViewDate Then
+        If m_ViewType = modHelpers.lorsadexViewType.ViewDate Then
             tmrFocusT.Enabled = False
             If IsDate(Replace(txtSelectie.Text, ".", "/")) Then
                 m_ValueDate = CDate(Replace(txtSelectie.Text, ".", "/"))
@@ -540,7 +540,7 @@ Imports Microsoft.VisualBasic.Compatibility
         xfrm.lstComboList.Font = txtSelectie.Font
         xfrm.lstComboList.ForeColor = txtSelectie.ForeColor
 
-        If m_ViewType = Module2.lorsadexViewType.ViewCombo Then
+        If m_ViewType = modHelpers.lorsadexViewType.ViewCombo Then
 
             ' The list is loaded once. Clear and INIT_CONTROLS reset bFillCombo to force a reload.
             If bFillCombo = False Then
@@ -624,7 +624,7 @@ Imports Microsoft.VisualBasic.Compatibility
             tmrFocus.Enabled = False
         End If
 
-        If (m_ViewType = Module2.lorsadexViewType.ViewCombo) Then
+        If (m_ViewType = modHelpers.lorsadexViewType.ViewCombo) Then
 
             ' With no value, the selected row supplies value and text. If nothing is selected, the
             ' Item(0) access raises and On Error Resume Next continues with the next statement.
@@ -1056,7 +1056,7 @@ Imports Microsoft.VisualBasic.Compatibility
         End Get
         Set(ByVal Value As Date)
             m_ValueDate = Value
-            If m_ViewType = Module2.lorsadexViewType.ViewDate Then
+            If m_ViewType = modHelpers.lorsadexViewType.ViewDate Then
                 txtSelectie.Text = Format(m_ValueDate, "dd.MMM.yyyy")
             End If
             RaiseEvent ValueDateChange()
@@ -1522,7 +1522,7 @@ Imports Microsoft.VisualBasic.Compatibility
 
         m_Value = m_def_Value
         m_ValueDate = m_def_ValueDate
-        m_ViewType = Module2.lorsadexViewType.ViewCombo
+        m_ViewType = modHelpers.lorsadexViewType.ViewCombo
         m_MinDate = m_def_MinDate
         m_MaxDate = m_def_MaxDate
         m_FirstfromListSelected = m_def_FirstfromListSelected
@@ -1549,7 +1549,7 @@ Imports Microsoft.VisualBasic.Compatibility
     Private Sub txtSelectie_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSelectie.TextChanged
 
         If xfrm Is Nothing Then Exit Sub
-        If m_ViewType = Module2.lorsadexViewType.ViewCombo Then
+        If m_ViewType = modHelpers.lorsadexViewType.ViewCombo Then
 
             m_ItemSelected = xfrm.lstComboList.Items.Item("k" & m_Value)
             RaiseEvent ValueChanged(Me, Nothing)

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft
 
-Module Module1
+Module modToolTip
 
     ' System Window style to define a tooltip window
     Public Const TOOLTIPS_CLASS As String = "tooltips_class32"
@@ -43,7 +43,7 @@ Module Module1
     Public Structure TTHITTESTINFO
         Dim hwnd As Integer
         Dim pt As POINTAPI
-        Dim ti As Module1.TOOLINFO
+        Dim ti As modToolTip.TOOLINFO
     End Structure
 
     ''' <summary>
@@ -51,7 +51,7 @@ Module Module1
     ''' match NMTTDISPINFO.
     ''' </summary>
     Public Structure NMTTDISPINFO
-        Dim hdr As Module1.NMHDR
+        Dim hdr As modToolTip.NMHDR
         Dim lpszText As Integer
         <VBFixedString(80), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=80)> Public szText() As Char
         Dim hinst As Integer
@@ -60,7 +60,7 @@ Module Module1
     End Structure
 
     ''' <summary>
-    ''' This is a separate type from Module2.NMHDR with the same layout, and the two are not
+    ''' This is a separate type from modHelpers.NMHDR with the same layout, and the two are not
     ''' interchangeable.
     ''' </summary>
     Public Structure NMHDR

@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports Microsoft.VisualBasic
 
 
-Module Module2
+Module modHelpers
 
     ''' <summary>
     ''' These are private constants, independent of those in other modules.
@@ -13,7 +13,7 @@ Module Module2
     Private Const GWL_STYLE As Short = -16
     Private Const ES_NUMBER As Integer = &H2000
     ''' <summary>
-    ''' This is public here, while the WM_USER in Module1 is private to that module.
+    ''' This is public here, while the WM_USER in modToolTip is private to that module.
     ''' </summary>
     Public Const WM_USER As Integer = &H400
 
@@ -54,7 +54,7 @@ Module Module2
         ViewDate
     End Enum
     ''' <summary>
-    ''' This is separate from Module1.NMHDR, and the two are not interchangeable.
+    ''' This is separate from modToolTip.NMHDR, and the two are not interchangeable.
     ''' </summary>
     Public Structure NMHDR
         Dim hwndFrom As Integer
@@ -64,7 +64,7 @@ Module Module2
 
 #End Region
 
-#Region "Placeholder Functions"
+#Region "Helper Functions"
 
     Public Function LOWORDTP(ByRef dwValue As Integer) As Short
         MoveMemory(LOWORDTP, dwValue, 2)
