@@ -207,7 +207,6 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' database.
     ''' </summary>
     Public sSQLConexiune As String
-    Private m_EXECUTA As String
 
     Public sSQLScript As String
     Public strBeforeKeydown As String
@@ -315,8 +314,6 @@ Imports Microsoft.VisualBasic.Compatibility
 
 #Region "GENERATED EVENT KEYUP"
     Public Shadows Event KeyUp(ByVal Sender As Object, ByVal e As lorsadex_ComboBox.KeyUpEventArgs)
-
-    Dim xx As System.Windows.Forms.ListViewItem
 #End Region
 
 #Region "GENERATED EVENT MOUSEDOWN"
@@ -697,7 +694,7 @@ Imports Microsoft.VisualBasic.Compatibility
     Private Sub ctrl_lorsadex_Combo_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
-        Dim Caps As Object = (Shift And 1) > 0
+        Dim Caps As Boolean = (Shift And 1) > 0
 
         bChange = False
 
@@ -762,7 +759,7 @@ Imports Microsoft.VisualBasic.Compatibility
         ElseIf KeyCode = System.Windows.Forms.Keys.Left Or KeyCode = System.Windows.Forms.Keys.Right Then
 
             Exit Sub
-        ElseIf (KeyCode = 9 And Shift = 1) Or (KeyCode = 9 And Shift = 0) Or KeyCode = 16 Then 'shift-tab
+        ElseIf (KeyCode = System.Windows.Forms.Keys.Tab And Shift = 1) Or (KeyCode = System.Windows.Forms.Keys.Tab And Shift = 0) Or KeyCode = System.Windows.Forms.Keys.ShiftKey Then 'shift-tab
 
             If Not xfrm Is Nothing Then
                 If xfrm.Visible = True Then
@@ -772,7 +769,7 @@ Imports Microsoft.VisualBasic.Compatibility
             End If 'xfrm nothing
 
 
-        ElseIf KeyCode = 13 Or KeyCode = 115 Then 'enter
+        ElseIf KeyCode = System.Windows.Forms.Keys.Return Or KeyCode = System.Windows.Forms.Keys.F4 Then 'enter
             ' The query runs only in bound mode with a table set, a non-empty prefix, and a prefix
             ' different from the one last searched. Pressing Enter twice on the same prefix
             ' therefore queries only once.
@@ -782,8 +779,7 @@ Imports Microsoft.VisualBasic.Compatibility
                 ' case. For example "Name as Denumire, Code" searches "Name ". Single quotes in
                 ' the prefix are doubled, so O'Neil becomes O''Neil, and "order by 2" sorts on the
                 ' first sBoundText column.
-                m_EXECUTA = "Select distinct " & m_sBoundId & ", " & m_sBoundText & " from " & m_Table_Bound & " (nolock) where " & m_sBoundWhere & IIf(m_sBoundWhere <> "", " and ", "") & Split(Split(m_sBoundText, ",", -1, CompareMethod.Text)(0), "as", -1, CompareMethod.Text)(0) & " like '" & Replace(strKeyPress, "'", "''") & "%' " & IIf(m_sBoundGroupBy <> "", " group by " & m_sBoundGroupBy, "") & " order by 2 "
-                sSQLScript = m_EXECUTA
+                sSQLScript = "Select distinct " & m_sBoundId & ", " & m_sBoundText & " from " & m_Table_Bound & " (nolock) where " & m_sBoundWhere & IIf(m_sBoundWhere <> "", " and ", "") & Split(Split(m_sBoundText, ",", -1, CompareMethod.Text)(0), "as", -1, CompareMethod.Text)(0) & " like '" & Replace(strKeyPress, "'", "''") & "%' " & IIf(m_sBoundGroupBy <> "", " group by " & m_sBoundGroupBy, "") & " order by 2 "
                 strKey_Search = strKeyPress
                 FILL_COMBO()
                 ' When the search returns nothing, both prefixes are cleared so the next Enter
@@ -821,7 +817,7 @@ Imports Microsoft.VisualBasic.Compatibility
                 RaiseEvent ValueChanged(Me, Nothing)
                 txtSelectie.SelectionLength = 0
                 txtSelectie.SelectionStart = 0
-            ElseIf KeyCode = 8 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Back Then
                 If Len(strKeyPress) > 1 Then
                     strKeyPress = Microsoft.VisualBasic.Left(strKeyPress, Len(strKeyPress) - 1)
                 Else
@@ -830,52 +826,52 @@ Imports Microsoft.VisualBasic.Compatibility
 
                 Prepare_DropDown(KeyCode)
             Else
-                ' Digits from key codes 96 to 105 are appended only when GetKeyState(144) returns
-                ' exactly 1. A return value with the high (key down) bit set fails this test.
-                If GetKeyState(144) = 1 Then
-                    If KeyCode = 96 Then strKeyPress = strKeyPress & "0"
-                    If KeyCode = 97 Then strKeyPress = strKeyPress & "1"
-                    If KeyCode = 98 Then strKeyPress = strKeyPress & "2"
-                    If KeyCode = 99 Then strKeyPress = strKeyPress & "3"
-                    If KeyCode = 100 Then strKeyPress = strKeyPress & "4"
-                    If KeyCode = 101 Then strKeyPress = strKeyPress & "5"
-                    If KeyCode = 102 Then strKeyPress = strKeyPress & "6"
-                    If KeyCode = 103 Then strKeyPress = strKeyPress & "7"
-                    If KeyCode = 104 Then strKeyPress = strKeyPress & "8"
-                    If KeyCode = 105 Then strKeyPress = strKeyPress & "9"
+                ' Keypad digits are appended only when GetKeyState(NumLock) returns exactly 1. A
+                ' return value with the high (key down) bit set fails this test.
+                If GetKeyState(System.Windows.Forms.Keys.NumLock) = 1 Then
+                    If KeyCode = System.Windows.Forms.Keys.NumPad0 Then strKeyPress = strKeyPress & "0"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad1 Then strKeyPress = strKeyPress & "1"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad2 Then strKeyPress = strKeyPress & "2"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad3 Then strKeyPress = strKeyPress & "3"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad4 Then strKeyPress = strKeyPress & "4"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad5 Then strKeyPress = strKeyPress & "5"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad6 Then strKeyPress = strKeyPress & "6"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad7 Then strKeyPress = strKeyPress & "7"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad8 Then strKeyPress = strKeyPress & "8"
+                    If KeyCode = System.Windows.Forms.Keys.NumPad9 Then strKeyPress = strKeyPress & "9"
                 End If
 
-                If KeyCode = 189 Then
+                If KeyCode = System.Windows.Forms.Keys.OemMinus Then
                     strKeyPress = strKeyPress & "-"
-                ElseIf KeyCode = 190 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemPeriod Then
                     strKeyPress = strKeyPress & "."
-                ElseIf KeyCode = 191 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemQuestion Then
                     strKeyPress = strKeyPress & "/"
-                ElseIf KeyCode = 53 And Caps Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.D5 And Caps Then
                     strKeyPress = strKeyPress & "%"
-                ElseIf KeyCode = 32 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.Space Then
                     strKeyPress = strKeyPress & " "
-                ElseIf KeyCode = 186 Or KeyCode = 222 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemSemicolon Or KeyCode = System.Windows.Forms.Keys.OemQuotes Then
                     ' Chr of the key code itself is appended, so the glyph depends on the system
                     ' ANSI code page.
                     strKeyPress = strKeyPress & UCase(Chr(KeyCode))
-                ElseIf KeyCode = 219 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemOpenBrackets Then
                     ' These three key codes append fixed letters whatever the active keyboard
                     ' layout is.
                     strKeyPress = strKeyPress & "Ă"
-                ElseIf KeyCode = 220 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemPipe Then
                     strKeyPress = strKeyPress & "Â"
-                ElseIf KeyCode = 221 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.OemCloseBrackets Then
                     strKeyPress = strKeyPress & "Î"
                 Else
                     If KeyCode > 64 And KeyCode < 91 Then strKeyPress = strKeyPress & Chr(KeyCode)
                     If KeyCode > 47 And KeyCode < 58 Then strKeyPress = strKeyPress & Chr(KeyCode)
                 End If
-                If KeyCode = 46 Then strKeyPress = ""
+                If KeyCode = System.Windows.Forms.Keys.Delete Then strKeyPress = ""
                 ' In bound mode typing does not open the list. It clears the value and the
                 ' selection and shows the typed prefix fully selected. Enter then runs the
                 ' database search.
-                If m_Bound = True And KeyCode <> 46 Then
+                If m_Bound = True And KeyCode <> System.Windows.Forms.Keys.Delete Then
 
                     m_Value = 0
                     If Not xfrm Is Nothing Then
@@ -921,10 +917,7 @@ Imports Microsoft.VisualBasic.Compatibility
             xfrm.Parent_hwnd = Me.Handle.ToInt32
         End If
 
-        Dim objLocal As clsMain
-
         bFillCombo = True
-        objLocal = New clsMain
 
         ' The database is read only when both a connection string and a script are set. Otherwise
         ' the list keeps whatever Add put in it.
@@ -1464,8 +1457,8 @@ Imports Microsoft.VisualBasic.Compatibility
         Dim lMouseRight As Boolean = True
         While Not (lMouseLeft = False And lMouseRight = False)
             System.Windows.Forms.Application.DoEvents()
-            lMouseLeft = (modDeclares.GetAsyncKeyState(1) <> 0)
-            lMouseRight = (modDeclares.GetAsyncKeyState(2) <> 0)
+            lMouseLeft = (modDeclares.GetAsyncKeyState(VK_LBUTTON) <> 0)
+            lMouseRight = (modDeclares.GetAsyncKeyState(VK_RBUTTON) <> 0)
         End While
         tmrFocus.Enabled = True
 
@@ -1479,28 +1472,28 @@ Imports Microsoft.VisualBasic.Compatibility
     Function InFocusControl(ByVal ObjecthWnd As Integer) As Boolean
         On Error Resume Next
         Dim Mouse As modTypeEnum.POINTAPI
-        Dim xxPozControl As clsToolTip.RECT
-        Dim xxPozControlList As clsToolTip.RECT
+        Dim rctControl As clsToolTip.RECT
+        Dim rctList As clsToolTip.RECT
         Dim bLeft As Boolean
         Dim bRight As Boolean
         '================================
 
         modDeclares.GetCursorPos(Mouse)
 
-        modDeclares.GetWindowRect(ObjecthWnd, xxPozControl)
-        modDeclares.GetWindowRect(xfrm.Handle.ToInt32, xxPozControlList)
+        modDeclares.GetWindowRect(ObjecthWnd, rctControl)
+        modDeclares.GetWindowRect(xfrm.Handle.ToInt32, rctList)
 
-        bLeft = (modDeclares.GetAsyncKeyState(1) <> 0)
-        bRight = (modDeclares.GetAsyncKeyState(2) <> 0)
+        bLeft = (modDeclares.GetAsyncKeyState(VK_LBUTTON) <> 0)
+        bRight = (modDeclares.GetAsyncKeyState(VK_RBUTTON) <> 0)
         '============================================================
 
-        If Mouse.X >= xxPozControl.Left_Renamed And Mouse.X <= xxPozControl.Right_Renamed And Mouse.Y >= xxPozControl.Top And Mouse.Y <= xxPozControl.Bottom Then
+        If Mouse.X >= rctControl.Left_Renamed And Mouse.X <= rctControl.Right_Renamed And Mouse.Y >= rctControl.Top And Mouse.Y <= rctControl.Bottom Then
             InFocusControl = True
         Else
             If bLeft Or bRight Then
-                If Mouse.X < xxPozControl.Left_Renamed Or Mouse.X > xxPozControl.Right_Renamed Or Mouse.Y < xxPozControl.Top Or Mouse.Y > xxPozControl.Bottom Then
+                If Mouse.X < rctControl.Left_Renamed Or Mouse.X > rctControl.Right_Renamed Or Mouse.Y < rctControl.Top Or Mouse.Y > rctControl.Bottom Then
 
-                    If Mouse.X < xxPozControlList.Left_Renamed Or Mouse.X > xxPozControlList.Right_Renamed Or Mouse.Y < xxPozControlList.Top Or Mouse.Y > xxPozControlList.Bottom Then
+                    If Mouse.X < rctList.Left_Renamed Or Mouse.X > rctList.Right_Renamed Or Mouse.Y < rctList.Top Or Mouse.Y > rctList.Bottom Then
                         InFocusControl = False
                         If xfrm.Visible = True Then
 
@@ -1580,8 +1573,8 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' Dropping xfrm and resetting bFillCombo makes the next drop-down build and load a new list.
     ''' </summary>
     Public Sub Clear()
-        Dim i As Long
-        i = m_Value
+        Dim OldValue As Long
+        OldValue = m_Value
         If Not xfrm Is Nothing Then
             If xfrm.Parent_hwnd = Nothing Then
                 xfrm = New frmCtrl_Combo
@@ -1600,7 +1593,7 @@ Imports Microsoft.VisualBasic.Compatibility
         txtSelectie.Text = ""
         sSQLScript = ""
         m_Value = 0
-        If i <> m_Value Then RaiseEvent ValueChanged(Me, Nothing)
+        If OldValue <> m_Value Then RaiseEvent ValueChanged(Me, Nothing)
     End Sub
 
     ''' <summary>
@@ -1610,7 +1603,7 @@ Imports Microsoft.VisualBasic.Compatibility
     Public Sub Add(Optional ByRef Index As Integer = 0, Optional ByRef Key As String = "", Optional ByRef Text As String = "", Optional ByRef Icon As Short = 0, Optional ByRef SmallIcon As Short = 0, Optional ByRef Tag As Integer = 0)
 
         On Error Resume Next
-        Dim w As System.Windows.Forms.ListViewItem
+        Dim oLstItm As System.Windows.Forms.ListViewItem
         If xfrm.Parent_hwnd = Nothing Then
             xfrm = New frmCtrl_Combo
             xfrm.Parent_hwnd = Me.Handle.ToInt32
@@ -1622,10 +1615,10 @@ Imports Microsoft.VisualBasic.Compatibility
             bFillCombo = False
             Exit Sub
         End If
-        w = xfrm.lstComboList.Items.Add(Key, Text, "")
-        w.Tag = CStr(Tag)
+        oLstItm = xfrm.lstComboList.Items.Add(Key, Text, "")
+        oLstItm.Tag = CStr(Tag)
         ' Matches the item's bold setting to the control's font.
-        w.Font = VB6.FontChangeBold(w.Font, Font.Bold)
+        oLstItm.Font = VB6.FontChangeBold(oLstItm.Font, Font.Bold)
 
         If xfrm.lstComboList.Items.Count = 0 Then
             m_Value = 0

@@ -239,10 +239,9 @@ Friend Class frmCtrl_Combo
     Private Sub tmrFocus_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrFocus.Tick
         On Error Resume Next
         Dim Mouse_Pos As Point
-        Dim Mouse_PosOtherApp As Point
+        Dim Mouse_PosClient As Point
         Mouse_Pos = Windows.Forms.Cursor.Position
-        Mouse_PosOtherApp = Me.PointToClient(Mouse_Pos)
-        mObjParent.PointToClient(Mouse_Pos)
+        Mouse_PosClient = Me.PointToClient(Mouse_Pos)
         Dim lLeft As Boolean
         Dim lRight As Boolean
         lLeft = GetAsyncKeyState(VK_LBUTTON)
@@ -254,20 +253,20 @@ Friend Class frmCtrl_Combo
             Exit Sub
         End If
 
-        If Mouse_PosOtherApp.X < 0 And lLeft Then
+        If Mouse_PosClient.X < 0 And lLeft Then
             Me.Hide()
         End If
-        If Mouse_PosOtherApp.Y < 0 And lLeft Then
+        If Mouse_PosClient.Y < 0 And lLeft Then
             Me.Hide()
         End If
 
         ' With no border, the form's location maps to client point 0, 0, so the right bound is
         ' just the width: 396 for the designer size.
-        If Mouse_PosOtherApp.X > PointToClient(Me.Location).X + Me.Width And lLeft Then
+        If Mouse_PosClient.X > PointToClient(Me.Location).X + Me.Width And lLeft Then
             Me.Hide()
         End If
 
-        If Mouse_PosOtherApp.Y > PointToClient(Me.Location).Y + Me.Height And lLeft Then
+        If Mouse_PosClient.Y > PointToClient(Me.Location).Y + Me.Height And lLeft Then
             Me.Hide()
         End If
         'True - Visible status else false

@@ -51,7 +51,7 @@ Le:     ' White
     ''' </summary>
     Public Sub DropShadow(ByRef hwnd As Integer)
 
-        Call SetClassLong(hwnd, GCL_STYLE, GetClassLong(hwnd, GCL_STYLE) Or &H20000)
+        Call SetClassLong(hwnd, GCL_STYLE, GetClassLong(hwnd, GCL_STYLE) Or CS_DROPSHADOW)
     End Sub
 
     ''' <summary>
@@ -215,36 +215,36 @@ Le:     ' White
     End Sub
 
     ''' <summary>
-    ''' Draws a strip one unit thick and Lenght long in the given orientation.
+    ''' Draws a strip one unit thick and Length long in the given orientation.
     ''' </summary>
-    Public Sub GradientLine(ByRef hdc As Integer, ByRef X As Integer, ByRef Y As Integer, ByRef Lenght As Integer, ByRef iOrientation As clsMain.MyOrientation, ByRef Color1 As Integer, ByRef Color2 As Integer)
+    Public Sub GradientLine(ByRef hdc As Integer, ByRef X As Integer, ByRef Y As Integer, ByRef Length As Integer, ByRef iOrientation As clsMain.MyOrientation, ByRef Color1 As Integer, ByRef Color2 As Integer)
         If iOrientation = clsMain.MyOrientation.pbVertical Then
-            DrawGradient(hdc, X, Y, 1, Lenght, GetRGBColors(Color1), GetRGBColors(Color2), 1)
+            DrawGradient(hdc, X, Y, 1, Length, GetRGBColors(Color1), GetRGBColors(Color2), 1)
         Else
-            DrawGradient(hdc, X, Y, Lenght, 1, GetRGBColors(Color1), GetRGBColors(Color2), 0)
+            DrawGradient(hdc, X, Y, Length, 1, GetRGBColors(Color1), GetRGBColors(Color2), 0)
         End If
     End Sub
 
     Public Sub Transparency(ByVal hwnd As Integer, ByVal bAlpha As Byte)
-        Dim l_hWnd As Integer
+        Dim lExStyle As Integer
 
         ' The layered style has to be set before SetLayeredWindowAttributes, which applies only to
         ' layered windows. A bAlpha of 0 is fully transparent and 255 is opaque.
-        l_hWnd = GetWindowLong(hwnd, GWL_EXSTYLE)
-        l_hWnd = l_hWnd Or WS_EX_LAYERED
-        SetWindowLong(hwnd, GWL_EXSTYLE, l_hWnd)
-        SetLayeredWindowAttributes(hwnd, 0, bAlpha, &H2)
+        lExStyle = GetWindowLong(hwnd, GWL_EXSTYLE)
+        lExStyle = lExStyle Or WS_EX_LAYERED
+        SetWindowLong(hwnd, GWL_EXSTYLE, lExStyle)
+        SetLayeredWindowAttributes(hwnd, 0, bAlpha, LWA_ALPHA)
     End Sub
 
     Public Sub DisableAlpha(ByVal hwnd As Integer)
-        Dim l_hWnd As Integer, explode As clsToolTip.RECT
+        Dim lExStyle As Integer, rct As clsToolTip.RECT
 
-        l_hWnd = GetWindowLong(hwnd, GWL_EXSTYLE)
-        l_hWnd = l_hWnd And Not WS_EX_LAYERED
-        SetWindowLong(hwnd, GWL_EXSTYLE, l_hWnd)
+        lExStyle = GetWindowLong(hwnd, GWL_EXSTYLE)
+        lExStyle = lExStyle And Not WS_EX_LAYERED
+        SetWindowLong(hwnd, GWL_EXSTYLE, lExStyle)
         ' Once the layered style is dropped the window has to repaint itself, so it is redrawn
         ' here.
-        Call RedrawWindow(hwnd, explode, 0, &H485)
+        Call RedrawWindow(hwnd, rct, 0, RDW_ALLCHILDREN Or RDW_ERASE Or RDW_FRAME Or RDW_INVALIDATE)
 
     End Sub
 
@@ -329,7 +329,7 @@ Le:     ' White
             End If
             value = HC
         Loop
-        HexEx = FormatLenght(hnumber, 6)
+        HexEx = FormatLength(hnumber, 6)
     End Function
 
     ''' <summary>
@@ -348,19 +348,19 @@ Le:     ' White
     End Function
 
     ''' <summary>
-    ''' Trims the text, then left-pads it with zeros to iLenght. Text that is already that long or
+    ''' Trims the text, then left-pads it with zeros to iLength. Text that is already that long or
     ''' longer comes back unchanged, not cut.
     ''' </summary>
-    Public Function FormatLenght(ByRef sText As String, Optional ByRef iLenght As Short = 6) As String
+    Public Function FormatLength(ByRef sText As String, Optional ByRef iLength As Short = 6) As String
 
         Dim strTemp As String
         strTemp = Trim(sText)
-        If Len(strTemp) < iLenght Then
-            Do While Not (Len(strTemp) = iLenght)
+        If Len(strTemp) < iLength Then
+            Do While Not (Len(strTemp) = iLength)
                 strTemp = "0" & strTemp
             Loop
         End If
-        FormatLenght = strTemp
+        FormatLength = strTemp
 
     End Function
 
