@@ -315,7 +315,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
     Private Sub cbutCautare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbutCautare.Click
         Dim rst As Recordset = New Recordset
         Dim cn As Connection = Nothing
-        Dim lProcent, lCount As Long
+        Dim lLeft, lStep As Long
 
         Try
 
@@ -344,16 +344,16 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 If strReportName = "CR_REPORT_JVN" Then
                     rpt = New CR_REPORT_JVN
                 ElseIf strReportName = "CR_REGISTRU_VANZARI_NORMAL" Then
-                    lProcent = 4592
-                    lCount = 975
+                    lLeft = 4592
+                    lStep = 975
                     rpt = New CR_REGISTRU_VANZARI_NORMAL
                 ElseIf strReportName = "CR_REGISTRU_VANZARI_NORMAL_2010" Then
-                    lProcent = 4592
-                    lCount = 900
+                    lLeft = 4592
+                    lStep = 900
                     rpt = New CR_REGISTRU_VANZARI_NORMAL_2010
                 ElseIf strReportName = "CR_REGISTRU_VANZARI_SPECIAL" Then
-                    lProcent = 5000
-                    lCount = 1614
+                    lLeft = 5000
+                    lStep = 1614
                     rpt = New CR_REGISTRU_VANZARI_SPECIAL
                 Else
                     Exit Sub
@@ -369,12 +369,12 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 ElseIf strReportName = "CR_REGISTRU_CUMPARARI_CONTINUARE" Then
                     rpt = New CR_REGISTRU_CUMPARARI_CONTINUARE
                 ElseIf strReportName = "CR_REGISTRU_CUMPARARI_NORMAL" Then
-                    lProcent = 4592
-                    lCount = 780
+                    lLeft = 4592
+                    lStep = 780
                     rpt = New CR_REGISTRU_CUMPARARI_NORMAL
                 ElseIf strReportName = "CR_REGISTRU_CUMPARARI_SPECIAL" Then
-                    lProcent = 4592
-                    lCount = 1153
+                    lLeft = 4592
+                    lStep = 1153
                     rpt = New CR_REGISTRU_CUMPARARI_SPECIAL
                 Else
                     Exit Sub
@@ -384,10 +384,9 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
             ' This must run after rpt is created because it writes into rpt's sections. It also
             ' runs before the data source is set.
             FILL_HEADER_REPORT()
-            If lProcent <> 0 Or lCount <> 0 Then
-                ' lCount is passed as the step and lProcent as the left offset. Reports with both
-                ' left at zero keep the layout they were designed with.
-                Me.Design_Report(lCount, lProcent)
+            If lLeft <> 0 Or lStep <> 0 Then
+                ' Reports with both left at zero keep the layout they were designed with.
+                Me.Design_Report(lStep, lLeft)
             End If
 
             rpt.Database.Tables(0).SetDataSource(rst)
@@ -416,7 +415,6 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
         Dim cmd As SqlClient.SqlCommand
         Dim rst As SqlClient.SqlDataReader
         Dim cn As SqlClient.SqlConnection
-        Dim lngNrRecord As Long
         Dim lzText As TextObject
         Dim str() As String
 
@@ -426,7 +424,6 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
         cn.Open()
         cmd.Connection = cn
         rst = cmd.ExecuteReader
-        lngNrRecord = 0
         If Not rst Is Nothing Then
             While rst.Read
                 ' Cleared first, so a name missing from Section2 changes no other object's caption.
@@ -491,14 +488,12 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
         Dim cmd As SqlClient.SqlCommand
         Dim rst As SqlClient.SqlDataReader
         Dim cn As SqlClient.SqlConnection
-        Dim lngNrRecord As Long
 
         cmd = New SqlClient.SqlCommand("Select isnull(ReportName,'') as ReportName  from ProcTaxe_Versiuni (nolock) where Versiune = " & cboVersiune.Value)
         cn = New SqlClient.SqlConnection(strConnect)
         cn.Open()
         cmd.Connection = cn
         rst = cmd.ExecuteReader
-        lngNrRecord = 0
         If Not rst Is Nothing Then
             While rst.Read
                 ' The loop keeps the ReportName from the last row read. strReportName changes only
@@ -522,7 +517,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
         Dim scs As Sections ' Report Sections
         Dim sc, ro As Object
 
-        Dim lngS, lngNr, lngHeight, lngBottom As Long
+        Dim lngS, lngNr, lngTop, lngBottom As Long
         scs = rpt.ReportDefinition.Sections
         For Each sc In scs
             If sc.Name = "Section8" Then ' STRUCTURA JURNAL Dispersat
@@ -530,7 +525,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 lngNr = 0
                 rpo = sc.ReportObjects
                 For Each ro In rpo
-                    If ro.Kind = 1 Then
+                    If ro.Kind = ReportObjectKind.FieldObject Then
                         If Mid(ro.Name, 1, 2) = "ss" Then
                             ' Columns are placed in the order ReportObjects enumerates them, not
                             ' by name. With mLeft 4592 and mStep 975, the third match goes to 4592
@@ -546,7 +541,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 lngNr = 0
                 rpo = sc.ReportObjects
                 For Each ro In rpo
-                    If ro.Kind = 1 Then
+                    If ro.Kind = ReportObjectKind.FieldObject Then
                         If Mid(ro.Name, 1, 3) = "sss" Then
                             ro.Left = mLeft + mStep * lngNr
                             lngNr = lngNr + 1
@@ -559,7 +554,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 lngNr = 0
                 rpo = sc.ReportObjects
                 For Each ro In rpo
-                    If ro.Kind = 1 Then
+                    If ro.Kind = ReportObjectKind.FieldObject Then
                         ' The single-character prefix "s" also matches names starting with "ss" or
                         ' "st", so all of them count as columns here.
                         If Mid(ro.Name, 1, 1) = "s" Then
@@ -567,7 +562,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                             lngNr = lngNr + 1
                         End If
                     End If
-                    If ro.Kind = 3 Then
+                    If ro.Kind = ReportObjectKind.LineObject Then
                         slnObj = CType(ro, LineObject)
                         slnObj.LineColor = Color.Red
                         ' Only lines whose name, from the fifth character on, is a number of 610
@@ -575,7 +570,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                         ' number there makes CLng throw, and the error reaches the MsgBox in
                         ' cbutCautare_Click.
                         If CLng(Mid(slnObj.Name, 5)) >= 610 Then
-                            lngHeight = slnObj.Top
+                            lngTop = slnObj.Top
                             lngBottom = slnObj.Bottom
                             slnObj.Top = 0
                             slnObj.Bottom = 0
@@ -587,7 +582,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                             slnObj.Left = mLeft + mStep * lngS
                             ' The saved top and bottom are restored, so moving a line leaves its
                             ' vertical extent unchanged.
-                            slnObj.Top = lngHeight
+                            slnObj.Top = lngTop
                             slnObj.Bottom = lngBottom
                             slnObj.LineStyle = LineStyle.SingleLine
                             lngS = lngS + 1
@@ -602,7 +597,7 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
                 lngNr = 0
                 rpo = sc.ReportObjects
                 For Each ro In rpo
-                    If ro.Kind = 1 Then
+                    If ro.Kind = ReportObjectKind.FieldObject Then
                         If Mid(ro.Name, 1, 2) = "st" Then
                             ro.Left = mLeft + mStep * lngNr
                             lngNr = lngNr + 1

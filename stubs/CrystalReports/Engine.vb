@@ -11,12 +11,6 @@ Imports CrystalDecisions.Shared
 
 Namespace CrystalDecisions.CrystalReports.Engine
 
-    Public Enum ReportObjectKind
-        FieldObject = 1
-        TextObject = 2
-        LineObject = 3
-    End Enum
-
     Public Class ReportDocument
         Inherits System.ComponentModel.Component
 

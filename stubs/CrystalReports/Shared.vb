@@ -13,6 +13,12 @@ Namespace CrystalDecisions.Shared
         SingleLine = 1
     End Enum
 
+    Public Enum ReportObjectKind
+        FieldObject = 1
+        TextObject = 2
+        LineObject = 3
+    End Enum
+
     ''' <summary>Named by the typed reports' toolbox-bitmap attributes.</summary>
     Public Class ExportOptions
     End Class
