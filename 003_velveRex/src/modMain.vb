@@ -58,10 +58,9 @@ Module modMain
                 .Connection = conn
                 .Transaction = xTransaction
 
-                Dim bat As String = txtSQL
                 ' Every line that holds only an uppercase "GO" is a batch break. Each piece then
                 ' runs as its own command.
-                Dim stringSplitted As String() = System.Text.RegularExpressions.Regex.Split(bat, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
+                Dim stringSplitted As String() = System.Text.RegularExpressions.Regex.Split(txtSQL, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
                 For i As Int32 = 0 To UBound(stringSplitted)
                     .CommandText = stringSplitted(i)
                     .ExecuteNonQuery()
