@@ -10,7 +10,7 @@ Imports System.Windows.Forms.BorderStyle
  System.Drawing.ToolBoxBitmap(GetType(NumBox), "NumBox.ToolboxBitmap")> _
  Partial Public Class NumBox
 
-#Region "Events (B)"
+#Region "Events"
     Public Event FontChange()
     Public Event LockedChange()
     Public Event ValueMinChange()
@@ -29,7 +29,7 @@ Imports System.Windows.Forms.BorderStyle
     Public Event ValueMaxChange()
 #End Region
 
-#Region "Internal Variables (C)"
+#Region "Internal Variables"
     ' ---------------------------------------------------------------------------------------------------.
     '  Variables declaration area:                                                                       .
     ' ---------------------------------------------------------------------------------------------------
@@ -45,7 +45,7 @@ Imports System.Windows.Forms.BorderStyle
     Dim defBorderStyle As System.Windows.Forms.BorderStyle
     Dim defLocked As Boolean
     Dim defEnabled As Boolean
-    Dim fl As Boolean
+    Dim bKeyRefused As Boolean
     Dim pctNrDec As Short
     Dim pctMin As Double
     Dim pctMax As Double
@@ -58,7 +58,7 @@ Imports System.Windows.Forms.BorderStyle
     Dim sXFin As String
 #End Region
 
-#Region "Events Declaration (D)"
+#Region "Events Declaration"
     Public Shadows Event Change(ByVal Sender As Object, ByVal e As System.EventArgs)
     Public Shadows Event Click(ByVal Sender As Object, ByVal e As System.EventArgs)
     Public Shadows Event DblClick(ByVal Sender As Object, ByVal e As System.EventArgs)
@@ -75,7 +75,7 @@ Imports System.Windows.Forms.BorderStyle
         UserControl_Initialize()
     End Sub
 
-#Region "Internal Procedures (E)"
+#Region "Internal Procedures"
     Private Sub DefValues()
         defValue = 0
         defValueMin = -1.79769313486232E+108
@@ -133,28 +133,28 @@ bye:
         Dim pInitial As Short
         Dim pAux As Short
         On Error GoTo bye
-        ' fl is reset on every key and read by T1_KeyPress and T1_KeyUp. When it is True the
-        ' character of this key is swallowed and the key events are not raised to the host.
-        fl = False
+        ' bKeyRefused is reset on every key and read by T1_KeyPress and T1_KeyUp. When it is True
+        ' the character of this key is swallowed and the key events are not raised to the host.
+        bKeyRefused = False
         cInitial = T1.Text
         sXIni = T1.Text
         pInitial = T1.SelectionStart
         ' Backspace removes the character at 1-based position SelectionStart and Delete removes
         ' the one at SelectionStart + 1. If that character is the decimal separator, the key is
         ' refused. For example, in "1.50" with the caret at 2, Backspace hits "." and is blocked.
-        If ctNrDec > 0 And pInitial > 0 And (KeyCode = 8 Or KeyCode = 46) Then
+        If ctNrDec > 0 And pInitial > 0 And (KeyCode = System.Windows.Forms.Keys.Back Or KeyCode = System.Windows.Forms.Keys.Delete) Then
             pAux = pInitial
-            If KeyCode = 46 Then
+            If KeyCode = System.Windows.Forms.Keys.Delete Then
                 pAux = pAux + 1
             End If
             If IsChrDecimal(Mid(cInitial, pAux, 1)) Then
-                fl = True
+                bKeyRefused = True
                 eventArgs.SuppressKeyPress = True
                 Exit Sub
             End If
         End If
         If Not IsKeyCodeOk(KeyCode, Shift) Then
-            fl = True
+            bKeyRefused = True
             KeyCode = 0
             Exit Sub
         End If
@@ -166,13 +166,13 @@ bye: sbHandler("T_KeyDown", Err.Number, Err.Description)
     Private Function IsKeyCodeOk(ByRef KeyCode As Short, ByRef Shift As Short) As Boolean
         On Error GoTo bye
         IsKeyCodeOk = True
-        If KeyCode = 13 Then
+        If KeyCode = System.Windows.Forms.Keys.Return Then
             IsKeyCodeOk = False : Exit Function
         End If
         ' And binds tighter than Or, so digits are refused only together with a modifier. Codes
         ' 170 and up cover the punctuation keys, including minus, comma and period. T1_KeyPress
         ' lets "-" and the decimal separator back in.
-        If KeyCode >= 65 And KeyCode <= 90 Or KeyCode >= 170 Or KeyCode >= 48 And KeyCode <= 57 And Shift <> 0 Or (KeyCode = 111 Or KeyCode = 106 Or KeyCode = 107 Or KeyCode = 32) Then
+        If KeyCode >= 65 And KeyCode <= 90 Or KeyCode >= 170 Or KeyCode >= 48 And KeyCode <= 57 And Shift <> 0 Or (KeyCode = System.Windows.Forms.Keys.Divide Or KeyCode = System.Windows.Forms.Keys.Multiply Or KeyCode = System.Windows.Forms.Keys.Add Or KeyCode = System.Windows.Forms.Keys.Space) Then
             IsKeyCodeOk = False
         End If
 bye: sbHandler("IsKeyCodeOk", Err.Number, Err.Description)
@@ -256,14 +256,14 @@ bye: sbHandler("txtNumFormat", Err.Number, Err.Description)
         Dim KeyAscii As Short
         KeyAscii = Asc(eventArgs.KeyChar)
         On Error GoTo bye
-        If fl Then
+        If bKeyRefused Then
             ' This reopens what IsKeyCodeOk refused for two characters: a minus typed at the very
             ' start, and the decimal separator when decimals are allowed.
             If Chr(KeyAscii) = "-" And T1.SelectionStart = 0 Or Chr(KeyAscii) = ctDecSep And ctNrDec > 0 Then
-                fl = False
+                bKeyRefused = False
             End If
         End If
-        If fl Then
+        If bKeyRefused Then
             KeyAscii = 0
         Else
             RaiseEvent KeyPress(Me, New KeyPressEventArgs(KeyAscii))
@@ -288,10 +288,10 @@ bye: sbHandler("T_KeyPress", Err.Number, Err.Description)
         If Not IsNumeric(VB.Left(T1.Text, 1)) And VB.Left(T1.Text, 1) <> ctDecSep And VB.Left(T1.Text, 1) <> "-" Then
             T1.Text = Mid(T1.Text, 2, Len(T1.Text))
         End If
-        If fl Then
+        If bKeyRefused Then
             KeyCode = 0
         End If
-        If Not fl Or fl And KeyCodeIni = 8 Then
+        If Not bKeyRefused Or bKeyRefused And KeyCodeIni = System.Windows.Forms.Keys.Back Then
             Dim sIni2 As String = T1.Text
             Dim pIniNew As Short = T1.SelectionStart
             TxtNumFormat(sIni2, pIniNew, S1, PFin)
@@ -300,7 +300,7 @@ bye: sbHandler("T_KeyPress", Err.Number, Err.Description)
                 T1.Select(PFin, 0)
             End If
         End If
-        If Not fl Then
+        If Not bKeyRefused Then
             RaiseEvent KeyUp(Me, New KeyUpEventArgs(KeyCode, Shift))
         End If
         sXFin = T1.Text
@@ -404,16 +404,14 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
 
 #End Region
 
-#Region "Public Properties (F)"
+#Region "Public Properties"
     ' ---------------------------------------------------------------------------------------------------.
     '  Available Properties:                                                                             .
     ' ---------------------------------------------------------------------------------------------------'
 
     Public Overrides Property ForeColor() As System.Drawing.Color
         Get
-            Dim FontColor As System.Drawing.Color = T1.ForeColor
-
-            Return FontColor
+            Return T1.ForeColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
             T1.ForeColor = Value
@@ -423,8 +421,7 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
 
     Public Overrides Property BackColor() As System.Drawing.Color
         Get
-            Dim backC As System.Drawing.Color = T1.BackColor
-            Return backC
+            Return T1.BackColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
             T1.BackColor = Value
@@ -434,8 +431,7 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
 
     Public Overrides Property Font() As System.Drawing.Font
         Get
-            Dim fnt As System.Drawing.Font = T1.Font
-            Return fnt
+            Return T1.Font
         End Get
         Set(ByVal Value As System.Drawing.Font)
             T1.Font = Value
@@ -446,8 +442,7 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
     Public Property Alignment() As System.Drawing.ContentAlignment
         Get
             ' The text box aligns only horizontally: Left, Right and Center read back as the top row.
-            Dim al As System.Drawing.ContentAlignment = Choose(T1.TextAlign + 1, System.Drawing.ContentAlignment.TopLeft, System.Drawing.ContentAlignment.TopRight, System.Drawing.ContentAlignment.TopCenter)
-            Return al
+            Return Choose(T1.TextAlign + 1, System.Drawing.ContentAlignment.TopLeft, System.Drawing.ContentAlignment.TopRight, System.Drawing.ContentAlignment.TopCenter)
         End Get
         Set(ByVal Value As System.Drawing.ContentAlignment)
             If IsDBNull(Value) Then Value = 0
@@ -459,8 +454,7 @@ bye: sbHandler("UserControl_Initialize", Err.Number, Err.Description)
 
     Public Property BorderStyle() As System.Windows.Forms.BorderStyle
         Get
-            Dim b As System.Windows.Forms.BorderStyle = T1.BorderStyle
-            Return b
+            Return T1.BorderStyle
         End Get
         Set(ByVal Value As System.Windows.Forms.BorderStyle)
             On Error GoTo bye
@@ -473,8 +467,7 @@ bye: sbHandler("Property Let BorderStyle", Err.Number, Err.Description)
 
     Public Property Enabled() As Boolean
         Get
-            Dim ena As Boolean = T1.Enabled
-            Return ena
+            Return T1.Enabled
         End Get
         Set(ByVal Value As Boolean)
             On Error GoTo bye
@@ -487,8 +480,7 @@ bye: sbHandler("Property Let Enabled", Err.Number, Err.Description)
 
     Public Property Locked() As Boolean
         Get
-            Dim loc As Boolean = T1.ReadOnly
-            Return loc
+            Return T1.ReadOnly
         End Get
         Set(ByVal Value As Boolean)
             On Error GoTo bye
@@ -502,17 +494,15 @@ bye: sbHandler("Property Let Locked", Err.Number, Err.Description)
     Public Property Value() As Double
         Get
             On Error GoTo bye
-            On Error GoTo bye
             ' Reading Value writes back to the text box: empty text becomes "0" and a lone "-"
             ' becomes a formatted zero.
             If IsDBNull(T1.Text) Then T1.Text = CStr(0)
             If Len(T1.Text) = 0 Then T1.Text = CStr(0)
             If T1.Text = "-" Then T1.Text = FormatNumber(0, ctNrDec)
             Dim valTmp As String = T1.Text
-            Dim x As Double = 0.5
             ' FormatNumber(0.5, 1) gives "0.5" or "0,5", so its second character is the current
             ' decimal separator.
-            ctDecSep = FormatNumber(x, 1).Substring(1, 1)
+            ctDecSep = FormatNumber(0.5, 1).Substring(1, 1)
             If ctDecSep = "," Then
                 valTmp = Replace(valTmp, ".", "")
             Else
@@ -534,8 +524,7 @@ bye: sbHandler("Property Let Value", Err.Number, Err.Description)
 
     Public Property ValueMin() As Double
         Get
-            Dim a As Double = pctMin
-            Return a
+            Return pctMin
         End Get
         Set(ByVal Value As Double)
             On Error GoTo bye
@@ -548,8 +537,7 @@ bye: sbHandler("Property Let ValueMin", Err.Number, Err.Description)
 
     Public Property ValueMax() As Double
         Get
-            Dim a As Double = pctMax
-            Return a
+            Return pctMax
         End Get
         Set(ByVal Value As Double)
             On Error GoTo bye
@@ -562,8 +550,7 @@ bye: sbHandler("Property Let ValueMax", Err.Number, Err.Description)
 
     Public Property NoDecimalDigits() As Short
         Get
-            Dim num As Short = pctNrDec
-            Return num
+            Return pctNrDec
         End Get
         Set(ByVal Value As Short)
             On Error GoTo bye
@@ -580,8 +567,7 @@ bye: sbHandler("Property Let NoDecimalDigits", Err.Number, Err.Description)
 
     Public Property TextValue() As String
         Get
-            Dim txtVal As String = T1.Text
-            Return txtVal
+            Return T1.Text
         End Get
         Set(ByVal Value As String)
             T1.Text = Value

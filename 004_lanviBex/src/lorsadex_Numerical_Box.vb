@@ -4,7 +4,6 @@ Option Strict On
 Public Class lorsadex_Numerical_Box
 
     Private nonNumberEntered As Boolean = False
-    Private r1 As Double
     Private ctDecSep As String
     Dim mvarValue As Double
     Dim mvarNoDecimalDigits As Short
@@ -111,11 +110,11 @@ OK:
     Private Function IsKeyCodeOk(ByRef KeyCode As Short, ByRef Shift As Short) As Boolean
         Try
             IsKeyCodeOk = True
-            If KeyCode = 13 Then
+            If KeyCode = System.Windows.Forms.Keys.Return Then
                 IsKeyCodeOk = False
                 Exit Function
             End If
-            If KeyCode >= 65 And KeyCode <= 90 Or KeyCode >= 170 Or (KeyCode >= 48 And KeyCode <= 57) And Shift <> 0 Or KeyCode = 111 Or KeyCode = 106 Or KeyCode = 107 Or KeyCode = 32 Then
+            If KeyCode >= 65 And KeyCode <= 90 Or KeyCode >= 170 Or (KeyCode >= 48 And KeyCode <= 57) And Shift <> 0 Or KeyCode = System.Windows.Forms.Keys.Divide Or KeyCode = System.Windows.Forms.Keys.Multiply Or KeyCode = System.Windows.Forms.Keys.Add Or KeyCode = System.Windows.Forms.Keys.Space Then
                 IsKeyCodeOk = False
             End If
 
@@ -134,8 +133,7 @@ OK:
         MyBase.New()
         'This call Is required by the Windows Form Designer.
         InitializeComponent()
-        r1 = 0.5
-        ctDecSep = FormatNumber(r1, 1).Substring(1, 1) 'Gets The String Defining The Decimal Separator For The Current Locale
+        ctDecSep = FormatNumber(0.5, 1).Substring(1, 1) 'Gets The String Defining The Decimal Separator For The Current Locale
     End Sub
     Private Sub lorsadex_Numerical_Box_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
         ' Text that is empty or not a number becomes 0, so leaving the box always ends with a
