@@ -1575,12 +1575,6 @@ Imports Microsoft.VisualBasic.Compatibility
     Public Sub Clear()
         Dim OldValue As Long
         OldValue = m_Value
-        If Not xfrm Is Nothing Then
-            If xfrm.Parent_hwnd = Nothing Then
-                xfrm = New frmCtrl_Combo
-                xfrm.Parent_hwnd = Me.Handle.ToInt32
-            End If
-        End If
         ' Disposed first, so a list still shown closes with it and its window is not left to the
         ' garbage collector.
         If Not xfrm Is Nothing Then xfrm.Dispose()

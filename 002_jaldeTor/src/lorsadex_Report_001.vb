@@ -397,12 +397,11 @@ Public Class lorsadex_Report_001 : Inherits System.Windows.Forms.UserControl
             CrystalReportViewer1.Zoom(1)
             rpt.Refresh()
             rst = Nothing
-            cn.Close()
-            cn = Nothing
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            ' A report name that matches no branch, or a failure, leaves the connection open.
+            ' Closed here on every path, also after a report name that matches no branch or a
+            ' failure.
             If Not cn Is Nothing Then cn.Close()
         End Try
     End Sub

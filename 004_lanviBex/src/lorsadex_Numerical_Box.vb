@@ -11,8 +11,8 @@ Public Class lorsadex_Numerical_Box
 
     Public Property Value() As Double
         Get
-            ' A partial entry (empty, a lone minus or separator) keeps the last parsed value.
-            If IsNumeric(Me.Text) Then mvarValue = CDbl(Me.Text)
+            ' TextChanged keeps mvarValue at the last number in the box, so a partial entry (empty, a
+            ' lone minus or separator) reads the last parsed value.
             Value = mvarValue
         End Get
         Set(ByVal Value As Double)
